@@ -34,6 +34,30 @@ Public Class ClsTool
     ''' outline loaded by getToolData.
     ''' </summary>
     Friend toolData1(12) As toolData
+
+    ''' <summary>
+    ''' Slots 0 to 7 get the outlines of the eight types in selTools: seven vertices each, in pixels
+    ''' from the tip at (0, 0), the body away from the spindle axis (positive Y) on the front post.
+    ''' </summary>
+    Public Sub New()
+        Dim h As Single = tL2 * Math.Tan(pi / 6), bar As Single = 2 * tL1, r As Single = drD / 2
+        setTool(0, 0, 0, tL2, tB1, tL2, tL1, tB3, tL1, tB3, tL2, 0, tB2, 0, 0)
+        setTool(1, 0, 0, h, tL2, h, tL1, -h, tL1, -h, tL2, 0, 0, 0, 0)
+        setTool(2, 0, 0, 2 * tB1, 0, 2 * tB1, tL2, tL2, tL2 + tB2, tL2, tL1, 0, tL1, 0, 0)
+        setTool(3, 0, 0, tB2, -tB3, bar, -tB3, bar, -r, tB2, -r, 0, -tB1, 0, 0)
+        setTool(4, 0, 0, tB1 * Math.Tan(pi / 6) * 2, -2 * tB1, bar, -2 * tB1, bar, -r, -tB1, -r, -tB1 * Math.Tan(pi / 6) * 2, -2 * tB1, 0, 0)
+        setTool(5, 0, 0, -tL2, tB1, -tL2, tL1, -tB3, tL1, -tB3, tL2, 0, tB2, 0, 0)
+        setTool(6, 0, 0, 2 * tB1, 0, 2 * tB1, -2 * tB2, bar, -2 * tB2, bar, -r, 0, -r, 0, 0)
+        setTool(7, 0, 0, 0, 2 * tB1, tL2, 2 * tB1, tL2, tL1, 2 * tL2, tL1, 2 * tL2, 0, 0, 0)
+    End Sub
+
+    Private Sub setTool(ByVal i As Short, ByVal ParamArray xy() As Single)
+        toolData1(i).Name = selTools(i)
+        ReDim toolData1(i).ArData(6)
+        For k As Short = 0 To 6
+            toolData1(i).ArData(k) = New Point(xy(2 * k), xy(2 * k + 1))
+        Next
+    End Sub
     Sub showTool(ByVal t As String, ByVal Dnow As Single, ByVal Lnow As Single)
         Const True1 = True
         Dim i As Short

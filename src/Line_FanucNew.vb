@@ -287,7 +287,7 @@ Public Class line_FanucNew
         ' G73, G75 and G76 clear G7X after running, so each runs only once per line that sets it.
         Select Case G7X
             Case 71
-                If Not isG70 And Not ClsG71.outG71 Then
+                If Not isG70 And Not ClsG71_980TDb.outG71 Then
                     clsG71_1a.main()
 
                 End If

@@ -115,7 +115,7 @@ Public Class Line_Gsk928TEaNew
                         ' example, E8 gives a pitch of 25.4 / 8 = 3.175.
                         moveType.Fm = 25.4 / CType(lineAll.strE, Single)
                     End If
-                    moveType.mvType = lineType.GoLine
+                    moveType.mvType = movType.t螺纹切削
                     moveType.mS = lineAll.mS
                     ' A threading move with no positive spindle speed is skipped after the
                     ' message.

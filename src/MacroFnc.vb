@@ -122,7 +122,7 @@ Public Class MacroFnc
     End Function
 
     Private Shared Sub doThen(ByVal pLine As String)
-        Dim cFanuc As New SimuNCLathe2009.Line_Fanuc(pLine)
+        Dim cFanuc As New SimuNCLathe2009.line_FanucNew(pLine)
         cFanuc.doCmdLine()
         cFanuc.Main()
     End Sub

@@ -713,7 +713,7 @@ part1:
     Private Sub resetMark()
         Line_GSK980New.isG70 = False
         Line_GSK980New.G7X = 0
-        ClsG71.outG71 = False
+        ClsG71_980TDb.outG71 = False
         ClsG71.outG72 = False
         subprgSms = False
     End Sub

@@ -154,9 +154,7 @@ FileSaveErr:
     '检查后运行程序
     Public Sub runPrg()
 
-        ' This local hides the field ln. Setting frmPrg1.ln to Nothing elsewhere does not release
-        ' the interpreter object this loop is using.
-        Dim ln
+        ' The interpreter is kept in the field ln, where the cycle classes' doEsp reach it.
         Try
             ' Lines split only on CrLf. Text that uses bare LF stays as a single line.
             prgLns = Split(prgLines, vbCrLf)
@@ -396,11 +394,11 @@ DeleteErr:
         Select Case ncType
             Case 8
                 ' Each dialect gets the variable marker its formatter and checker expect:
-                ' lowercase r for 8, "#" for 0, 2 and 4, and R for 3.
+                ' lowercase r for 8, "#" for 0, 2, 4, 5, 6 and 7, and R for 3.
                 myCal_2010.vMark = "r"
                 TextBox1.CharacterCasing = CharacterCasing.Normal
                 CheckBox1.Checked = False
-            Case 0, 2, 4
+            Case 0, 2, 4, 5, 6, 7
                 myCal_2010.vMark = "#"
             Case 3
                 myCal_2010.vMark = "R"

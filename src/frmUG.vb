@@ -151,9 +151,9 @@ Public Class frmUG
                     If IsNumeric(splitTurret(1)) = True Then
                         Select Case ncType
                             Case 3
-                                txtG &= "T" & splitstring(1) & " D" & splitstring(1) & vbCrLf
+                                txtG &= "T" & splitTurret(1) & " D" & splitTurret(1) & vbCrLf
                             Case 1
-                                txtG &= "T" & splitstring(1) & splitstring(1) & vbCrLf
+                                txtG &= "T" & splitTurret(1) & splitTurret(1) & vbCrLf
                             Case Else
                                 txtG &= "T0" & splitTurret(1) & "0" & splitTurret(1) & vbCrLf
                         End Select
@@ -208,9 +208,9 @@ Public Class frmUG
             If splitstring(0) = "THREAD" Then
                 GType = 4
                 Dim splitLead() As String = Split(splitstring(1), ",")
-                ' Field 2 is taken as the lead. If neither condition matches, StrLead keeps the
-                ' value from the previous THREAD record.
-                If splitLead(1) = "PITCH" Or splitLead(2) = "LEAD" Then
+                ' Field 2 is taken as the lead when field 1 names it (PITCH or LEAD). Otherwise
+                ' StrLead keeps the value from the previous THREAD record.
+                If splitLead(1) = "PITCH" Or splitLead(1) = "LEAD" Then
                     StrLead = splitLead(2)
                 End If
             End If

@@ -13,7 +13,7 @@ Public Class line_Hnc
         Dim isMac As Boolean
 
         MacroHz.cmdLine = Split(cmdLine, " ")
-        ismacro(isMac)
+        MacroHz.ismacro(isMac)
         If isMac Then Exit Sub 'There is a macro needs to be  run.
 
         ' Threading (G32, G82) keeps F as given, since it is the lead rather than a feed rate.

@@ -356,3 +356,12 @@ Public Class moveType
     End Sub
 
 End Class
+
+''' <summary>
+''' The move types that moveType.main dispatches on: 0 rapid, 1 line, 4 thread.
+''' </summary>
+Public Enum movType
+    G00 = 0
+    G01 = 1
+    t螺纹切削 = 4
+End Enum
