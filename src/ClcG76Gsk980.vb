@@ -229,12 +229,12 @@ Public Class ClsG76_Hnc
          End If
          i = i + 1
          tmp2 = tmpd
-         Line_Gsk980.mR = R2
-         Line_Gsk980.mD = tmpd
-         Line_Gsk980.mL = L2
+         lineAll.mR = R2
+         lineAll.mD = tmpd
+         lineAll.mL = L2
          moveType.Fm = F2
-         moveType.mS = Line_Gsk980.mS
-         Line_Gsk980.doG92()
+         moveType.mS = lineAll.mS
+         lineAll.doG92(F2)
          If reset Then
             Line_Gsk980.G7X = Nothing
             Exit Sub
@@ -258,12 +258,12 @@ Public Class ClsG76_Hnc
       ' cutting until 
       For i = 1 To nn
          'step 2 Cut thread by finished cutting to D1 (finished )
-         Line_Gsk980.mR = R2
-         Line_Gsk980.mD = tmpd
-         Line_Gsk980.mL = L2
+         lineAll.mR = R2
+         lineAll.mD = tmpd
+         lineAll.mL = L2
          moveType.Fm = F2
-         moveType.mS = Line_Gsk980.mS
-         Line_Gsk980.doG92()
+         moveType.mS = lineAll.mS
+         lineAll.doG92(F2)
          If reset Then
             Line_Gsk980.G7X = Nothing
             Exit Sub

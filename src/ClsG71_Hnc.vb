@@ -63,7 +63,7 @@ Public Class ClsG71_Hnc
                 Case "Z"
                     W2 = CSng(line)
                 Case "R"
-                    R1 = CInt(line)
+                    R1 = CSng(line)
                 Case "P"
                     Pn = "N" + line
                 Case "Q"
@@ -98,11 +98,11 @@ Public Class ClsG71_Hnc
             ' If the first contour block leaves out the axis the cycle moves across, it takes that
             ' value from the cycle start point.
             If i = startN Then
-                If Line_Gsk980.G7X = 72 And G71Data_1(i - startN).Dn = 0 Then
+                If line_HncNew.G7X = 72 And G71Data_1(i - startN).Dn = 0 Then
                     G71Data_1(i - startN).Dn = D0
                 End If
 
-                If Line_Gsk980.G7X = 71 And G71Data_1(i - startN).Ln = 0 Then
+                If line_HncNew.G7X = 71 And G71Data_1(i - startN).Ln = 0 Then
                     G71Data_1(i - startN).Ln = L0
                 End If
 

@@ -190,7 +190,7 @@ Public Class Line_Gsk928TEaNew
                 lineAll.mG_1 = "02"
             Case "03", "3"                              '将 G03 转入数据库
                 lineAll.mG_1 = "03"
-            Case "32", "90", "92", "94"                 '将 G32 转入数据库
+            Case "32", "33", "90", "92", "94"           '将 G32 转入数据库
                 lineAll.mG_1 = Gcode
             Case "98", "99"                             '将 G98 与 G99 转入数据库
                 lineAll.mG_98 = Gcode

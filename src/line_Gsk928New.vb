@@ -208,7 +208,7 @@ Public Class line_Gsk928New
             Case "03", "3"
                 '''In MIL case,Reverse
                 mG_1 = "02"
-            Case "32"
+            Case "32", "33"
                 mG_1 = Gcode
 
             Case "90", "92", "94"
@@ -408,6 +408,8 @@ Public Class line_Gsk928New
     Public Sub M9897()
         Dim s As String
         Dim Stank As Boolean
+        ' A new call starts its pass count again.
+        If strM = "98" Then doneTm = 0
         If strP <> "" Then
             s = "N" & strP
             oldRunnumber = frmMain.frmPrg1.runNumber

@@ -382,7 +382,7 @@ Public Class line_SmsNew
                     If Left(lnStr(1), 1) = "L" And IsNumeric(lnStr(1).Substring(1)) Then
                         isSub = True : subName = lnStr(1) : tm = 1
                     End If
-                    If IsNumeric(lnStr(1)(1)) Or lnStr(1) = "GOTOB" Or lnStr(1) = "GOTOF" Or lnStr(1) = "RET" Then '宏程序里不需要加L,例如N20M98 200；
+                    If Not IsNumeric(lnStr(1)(1)) AndAlso lnStr(1)(1) <> "-" AndAlso lnStr(1) <> "GOTOB" AndAlso lnStr(1) <> "GOTOF" AndAlso lnStr(1) <> "RET" Then '宏程序里不需要加L,例如N20M98 200；
                         isSub = True : subName = lnStr(1) : tm = 1
                     End If
                 Case 2
@@ -392,7 +392,7 @@ Public Class line_SmsNew
                             isSub = True : subName = lnStr(1) : tm = CInt(lnStr(2).Substring(1))
                         End If
                     End If
-                    If IsNumeric(lnStr(1)(1)) Or lnStr(0) = "GOTOB" Or lnStr(0) = "GOTOF" Or lnStr(0) = "RET" Then
+                    If Not IsNumeric(lnStr(1)(1)) AndAlso lnStr(1)(1) <> "-" AndAlso lnStr(1) <> "GOTOB" AndAlso lnStr(1) <> "GOTOF" AndAlso lnStr(1) <> "RET" Then
                         If Left(lnStr(2), 1) = "P" Then
                             isSub = True : subName = lnStr(1) : tm = CInt(lnStr(2).Substring(1))
                         End If
@@ -410,7 +410,7 @@ Public Class line_SmsNew
                     If Left(lnStr(0), 1) = "L" And IsNumeric(lnStr(0).Substring(1)) Then
                         isSub = True : subName = lnStr(0) : tm = 1
                     End If
-                    If IsNumeric(lnStr(0)(1)) Or lnStr(0)(1) = "-" Or lnStr(0) = "GOTOB" Or lnStr(0) = "GOTOF" Or lnStr(0) = "RET" Then
+                    If Not IsNumeric(lnStr(0)(1)) AndAlso lnStr(0)(1) <> "-" AndAlso lnStr(0) <> "GOTOB" AndAlso lnStr(0) <> "GOTOF" AndAlso lnStr(0) <> "RET" Then
                         isSub = True : subName = lnStr(0) : tm = 1
                     End If
                 Case 1
@@ -420,7 +420,7 @@ Public Class line_SmsNew
                             isSub = True : subName = lnStr(0) : tm = CInt(lnStr(1).Substring(1))
                         End If
                     End If
-                    If IsNumeric(lnStr(0)(1)) Or lnStr(0) = "GOTOB" Or lnStr(0) = "GOTOF" Or lnStr(0) = "RET" Then
+                    If Not IsNumeric(lnStr(0)(1)) AndAlso lnStr(0)(1) <> "-" AndAlso lnStr(0) <> "GOTOB" AndAlso lnStr(0) <> "GOTOF" AndAlso lnStr(0) <> "RET" Then
                         If Left(lnStr(1), 1) = "P" Then
                             isSub = True : subName = lnStr(0) : tm = CInt(lnStr(1).Substring(1))
                         End If

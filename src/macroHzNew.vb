@@ -38,8 +38,8 @@ Public Class macroHzNew
     'IF 
     Public Shared Sub DoIf(ByVal strLine As String)
         cmdLine = Split(strLine, " ")
-        firstP = lineAll.findN("ELSE", False)
-        secondP = lineAll.findN("ENDIF", False)
+        firstP = findWord("ELSE")
+        secondP = findWord("ENDIF")
         Dim strExpr As String = ""
         For i As Short = 0 To UBound(cmdLine)
             If cmdLine(i) = "IF" Then
@@ -77,7 +77,7 @@ Public Class macroHzNew
 
     Public Shared Sub DoWhile(ByVal strLine As String)
         cmdLine = Split(strLine, " ")
-        firstP_W = lineAll.findN("WHILE", False)
+        firstP_W = findWord("WHILE")
         Dim strExpr As String = ""
         For i As Short = 0 To UBound(cmdLine)
             If cmdLine(i) = "WHILE" Then
@@ -100,7 +100,7 @@ Public Class macroHzNew
             Else
                 isLoop = False
                 ' A false test moves only the main program pointer.
-                frmMain.frmPrg1.runNumber = lineAll.findN("ENDW", False)
+                frmMain.frmPrg1.runNumber = findWord("ENDW")
             End If
         End If
     End Sub
