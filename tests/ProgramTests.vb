@@ -1,0 +1,98 @@
+Public Class ProgramTests
+    Private Shared Sub assertEnd(ByVal d As Single, ByVal l As Single)
+        Dim f As frmMain = UI.Main()
+        Assert.Contains("程序运行结束！", f.TextBox2.Text)
+        Assert.Equal(d, CSng(f.txtDnow.Text), 2)
+        Assert.Equal(l, CSng(f.txtLnow.Text), 2)
+    End Sub
+
+    <Fact>
+    Public Sub Gsk980ProgramRunsMovesCycleSubprogramAndVariable()
+        UI.Run(Sub()
+                   RunProgram(0, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
+                              "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
+                              "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
+                              "O0001", "G00 X95 Z10" & vbLf & "M99")
+                   assertEnd(100, 50)
+                   Assert.Equal(40.0F, MdlVar.hzV(1))
+               End Sub)
+    End Sub
+End Class
+
+Public Class MoreProgramTests
+    <Fact>
+    Public Sub FanucProgramRunsWhileLoop()
+        UI.Run(Sub()
+                   RunProgram(4, "G00 X90 Z5" & vbLf & "#1=0" & vbLf & "WHILE [#1 LT 3] DO1" & vbLf & "#1=#1+1" & vbLf & "END1" & vbLf &
+                              "G00 X70 Z-10" & vbLf & "M30")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(3.0F, MdlVar.hzV(1))
+                   Assert.Equal(-10.0F, CSng(UI.Main().txtLnow.Text), 2)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Gsk980RoughingAndFinishRunOnce()
+        UI.Run(Sub()
+                   RunProgram(0, "G00 X86 Z2" & vbLf & "G71 U2 R1" & vbLf & "G71 P10 Q20 U0.5 W0.1 F100" & vbLf &
+                              "N10 G00 X40" & vbLf & "G01 Z-30" & vbLf & "X60 Z-50" & vbLf & "N20 X86" & vbLf &
+                              "G00 X90 Z10" & vbLf & "G70 P10 Q20" & vbLf & "G00 X100 Z40" & vbLf & "M30")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(100.0F, CSng(UI.Main().txtDnow.Text), 2)
+                   Assert.Equal(40.0F, CSng(UI.Main().txtLnow.Text), 2)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MdiBlockMovesTheToolAndThreadWithoutSpindleIsRefused()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   f._Option1_1.Checked = True
+                   f.TextBox1.Text = "G01 X40 Z-10 F100"
+                   f.Command4.PerformClick()
+                   Assert.Equal(40.0F, CSng(f.txtDnow.Text), 2)
+                   Assert.Equal(-10.0F, CSng(f.txtLnow.Text), 2)
+                   lineAll.mS = 0
+                   f.TextBox1.Text = "G32 X40 Z-30 F2"
+                   f.Command4.PerformClick()
+                   Assert.Contains("车螺纹必须有适当的主轴转速。", UI.Messages)
+                   Assert.Equal(-10.0F, CSng(f.txtLnow.Text), 2)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Gsk928ProgramRunsG33AndRepeatedSubprogramCalls()
+        UI.Run(Sub()
+                   RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf &
+                              "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf & "G00 X90 Z30" & vbLf & "M02" & vbLf &
+                              "N100 G00 X80 Z0" & vbLf & "G01 W-1 F100" & vbLf & "M99")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(90.0F, CSng(UI.Main().txtDnow.Text), 2)
+                   Assert.Equal(30.0F, CSng(UI.Main().txtLnow.Text), 2)
+                   Assert.Equal(2.0F, moveType.Fm)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HncProgramRunsTwoWhileLoops()
+        UI.Run(Sub()
+                   RunProgram(2, "G00 X90 Z5" & vbLf & "#1=0" & vbLf & "WHILE #1 LT 2" & vbLf & "#1=#1+1" & vbLf & "ENDW" & vbLf &
+                              "#2=0" & vbLf & "WHILE #2 LT 3" & vbLf & "#2=#2+1" & vbLf & "ENDW" & vbLf & "G00 X70 Z-5" & vbLf & "M30")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(2.0F, MdlVar.hzV(1))
+                   Assert.Equal(3.0F, MdlVar.hzV(2))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SiemensProgramRunsParameterLinesAndSingleAxisBlocks()
+        UI.Run(Sub()
+                   RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf &
+                              "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(40.0F, MdlVar.hzV(1))
+                   Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)
+               End Sub)
+    End Sub
+End Class
