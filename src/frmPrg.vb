@@ -43,6 +43,8 @@ Public Class frmPrg
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         '保存文件并格式化
         Dim myObj As Object
+        ' The formatters and runPrg split lines on CrLf; a text box may hold bare LF line ends.
+        TextBox1.Text = Join(TextBox1.Lines, vbCrLf)
         Select Case ncType
             Case 0, 5, 7
                 myObj = New ClsFmtPrg0(TextBox1.Text)

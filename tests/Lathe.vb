@@ -41,7 +41,7 @@ Public Module Lathe
         f.mf1.PerformClick()
         Dim prg As frmPrg = f.frmPrg1
         prg.prgFileName = IO.Path.Combine(dir, "main.cnc")
-        prg.TextBox1.Text = text.Replace(vbLf, vbCrLf)
+        prg.TextBox1.Text = text
         prg.Button2.PerformClick()
         f._Option1_3.Checked = True
         f.Command4.PerformClick()
