@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The steps a user takes before a run, through the program's own windows: NC system in
-''' 设置机床及数控系统, NC start, blank 85/200/80/150 in 设置毛坯及工件坐标系, tool to the reference
+''' 设置机床及数控系统, blank 85/200/80/150 in 设置毛坯及工件坐标系, NC start, tool to the reference
 ''' point; then a program typed in a new program window, saved (formatted and checked) and run.
 ''' </summary>
 Public Module Lathe
@@ -12,23 +12,24 @@ Public Module Lathe
         Dim f As frmMain = UI.Main()
         Dim lathe As frmLathe = Forms.frmLathe
         lathe.Show()
-        lathe.Controls.Find("_Option3_" & nc, True)(0).Select()
         CType(lathe.Controls.Find("_Option3_" & nc, True)(0), RadioButton).Checked = True
         lathe.RadioButton3.Checked = True
         lathe.Button1.PerformClick()
-        If Not frmMain.Ready Then f.Command2.PerformClick()
         If frmMain.bDn = 0 Then
             f.m11.PerformClick()
             Dim blank As Form2 = Forms.Form2
             blank.TextBox1.Text = "85" : blank.TextBox2.Text = "200" : blank.TextBox3.Text = "80" : blank.TextBox4.Text = "150"
             blank.Button1.PerformClick()
         End If
+        ' NC start with a blank set enables 刀具回参考点.
+        If frmMain.Ready Then f.Command2.PerformClick()
+        f.Command2.PerformClick()
         f.Command1.PerformClick()
     End Sub
 
     ''' <summary>
     ''' Saves the program (and any subprograms, name and text) in a new folder and runs it in the
-    ''' given mode (3 自动). Returns the program window.
+    ''' 自动 mode. Returns the program window.
     ''' </summary>
     Public Function RunProgram(ByVal nc As Integer, ByVal text As String, ParamArray subs() As String) As frmPrg
         Prepare(nc)

@@ -55,6 +55,8 @@ Public Module UI
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.Close()
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                f.Close()
             End If
         Next
     End Sub
