@@ -6,10 +6,13 @@ Public Class ProgramTests
         Assert.Equal(l, CSng(f.txtLnow.Text), 2)
     End Sub
 
-    <Fact>
-    Public Sub Gsk980ProgramRunsMovesCycleSubprogramAndVariable()
+    <Theory>
+    <InlineData(0)>
+    <InlineData(6)>
+    Public Sub Gsk980ProgramRunsMovesCycleSubprogramAndVariable(ByVal nc As Integer)
         UI.Run(Sub()
-                   RunProgram(0, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
+                   MdlVar.hzV(1) = 0
+                   RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
                               "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
                               "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
                               "O0001", "G00 X95 Z10" & vbLf & "M99")
@@ -31,15 +34,23 @@ Public Class MoreProgramTests
                End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Gsk980RoughingAndFinishRunOnce()
+    <Theory>
+    <InlineData(0)>
+    <InlineData(4)>
+    Public Sub RoughingAndFinishRunOnceAndAStopReachesTheInterpreter(ByVal nc As Integer)
         UI.Run(Sub()
-                   RunProgram(0, "G00 X86 Z2" & vbLf & "G71 U2 R1" & vbLf & "G71 P10 Q20 U0.5 W0.1 F100" & vbLf &
+                   Dim prg As frmPrg = RunProgram(nc, "G00 X86 Z2" & vbLf & "G71 U2 R1" & vbLf & "G71 P10 Q20 U0.5 W0.1 F100" & vbLf &
                               "N10 G00 X40" & vbLf & "G01 Z-30" & vbLf & "X60 Z-50" & vbLf & "N20 X86" & vbLf &
                               "G00 X90 Z10" & vbLf & "G70 P10 Q20" & vbLf & "G00 X100 Z40" & vbLf & "M30")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(100.0F, CSng(UI.Main().txtDnow.Text), 2)
                    Assert.Equal(40.0F, CSng(UI.Main().txtLnow.Text), 2)
+                   ' The cycles' stop check clears the cycle state on the running interpreter.
+                   Line_GSK980New.G7X = 71
+                   MdlVar.Esp = True
+                   ClsG71_980TDb.doEsp()
+                   MdlVar.Esp = False
+                   Assert.Equal(0, Line_GSK980New.G7X)
                End Sub)
     End Sub
 
@@ -64,21 +75,26 @@ Public Class MoreProgramTests
     <Fact>
     Public Sub Gsk928ProgramRunsG33AndRepeatedSubprogramCalls()
         UI.Run(Sub()
-                   RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf &
-                              "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf & "G00 X90 Z30" & vbLf & "M02" & vbLf &
-                              "N100 G00 X80 Z0" & vbLf & "G01 W-1 F100" & vbLf & "M99")
+                   RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
+                              "G00 X80 Z0" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf & "G00 X90" & vbLf & "M02" & vbLf &
+                              "N100 G01 W-1 F100" & vbLf & "M99")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(90.0F, CSng(UI.Main().txtDnow.Text), 2)
-                   Assert.Equal(30.0F, CSng(UI.Main().txtLnow.Text), 2)
+                   Assert.Equal(-4.0F, CSng(UI.Main().txtLnow.Text), 2)
                    Assert.Equal(2.0F, moveType.Fm)
                End Sub)
     End Sub
 
     <Fact>
-    Public Sub HncProgramRunsTwoWhileLoops()
+    Public Sub HncProgramRunsTwoWhileLoopsCyclesAndThread()
         UI.Run(Sub()
-                   RunProgram(2, "G00 X90 Z5" & vbLf & "#1=0" & vbLf & "WHILE #1 LT 2" & vbLf & "#1=#1+1" & vbLf & "ENDW" & vbLf &
-                              "#2=0" & vbLf & "WHILE #2 LT 3" & vbLf & "#2=#2+1" & vbLf & "ENDW" & vbLf & "G00 X70 Z-5" & vbLf & "M30")
+                   UI.Messages.Clear()
+                   RunProgram(2, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "#1=0" & vbLf & "WHILE #1 LT 2" & vbLf & "#1=#1+1" & vbLf & "ENDW" & vbLf &
+                              "#2=0" & vbLf & "WHILE #2 LT 3" & vbLf & "#2=#2+1" & vbLf & "ENDW" & vbLf &
+                              "G80 X80 Z-20 F100" & vbLf & "G00 X86 Z2" & vbLf & "G71 U1.5 R0.5 P10 Q20 X0.4 Z0.1 F100" & vbLf &
+                              "N10 G00 X40" & vbLf & "G01 Z-30" & vbLf & "N20 X86" & vbLf & "G00 X50 Z5" & vbLf &
+                              "G76 C2 X36 Z-20 K1.3 U0.1 V0.1 Q0.9 F2" & vbLf & "G00 X70 Z-5" & vbLf & "M30")
+                   Assert.DoesNotContain("车螺纹必须有适当的主轴转速。", UI.Messages)
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(2.0F, MdlVar.hzV(1))
                    Assert.Equal(3.0F, MdlVar.hzV(2))
@@ -86,13 +102,31 @@ Public Class MoreProgramTests
     End Sub
 
     <Fact>
-    Public Sub SiemensProgramRunsParameterLinesAndSingleAxisBlocks()
+    Public Sub SiemensProgramRunsParameterLinesLoopAndSingleAxisBlocks()
         UI.Run(Sub()
-                   RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf &
-                              "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2")
+                   UI.Messages.Clear()
+                   RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "R2=0" & vbLf & "MA1: R2=R2+1" & vbLf & "IF R2 < 3 GOTOB MA1" & vbLf &
+                              "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Empty(UI.Messages.Where(Function(m) m.StartsWith("子程序")))
                    Assert.Equal(40.0F, MdlVar.hzV(1))
+                   Assert.Equal(3.0F, MdlVar.hzV(2))
                    Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)
+               End Sub)
+    End Sub
+End Class
+
+Public Class Gsk928TEaProgramTests
+    <Fact>
+    Public Sub VariableLoopAroundCycleArcAndThreadRuns()
+        UI.Run(Sub()
+                   RunProgram(8, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "r1=0" & vbLf & "N10 r1=r1+1" & vbLf & "G90 X80 Z-10 F100" & vbLf &
+                              "if (r1 < 3) then P10" & vbLf & "G01 X70 Z-10" & vbLf & "G02 X80 Z-15 R5" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
+                              "G00 X90 Z30" & vbLf & "M02")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(3.0F, MdlVar.hzV(1))
+                   Assert.Equal(2.0F, moveType.Fm)
+                   Assert.Equal(30.0F, CSng(UI.Main().txtLnow.Text), 2)
                End Sub)
     End Sub
 End Class

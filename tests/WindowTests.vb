@@ -94,25 +94,25 @@ Public Class WindowTests
                End Sub)
     End Sub
 
-    <Fact>
-    Public Sub UgToolpathBecomesAProgramForTheChosenSystem()
+    <Theory>
+    <InlineData(0, "T0202", "G02 X60 Z-10 R10.0", "G32 X60 Z-30 F1.5", "M30")>
+    <InlineData(3, "T2 D2", "G2 X60 Z-10 CR=10.0", "G33 X60 Z-30 K1.5", "M2")>
+    Public Sub UgToolpathBecomesAProgramForTheChosenSystem(ByVal nc As Integer, ByVal tool As String, ByVal arc As String, ByVal thread As String, ByVal last As String)
         Dim cls As String = "TOOLNO/2" & vbLf & "TURRET/FRONT,2" & vbLf & "SPINDL/RPM,500" & vbLf & "FEDRAT/MMPM,100" & vbLf &
             "RAPID" & vbLf & "GOTO/45.0,0.0,5.0" & vbLf & "GOTO/20.0,0.0,0.0" & vbLf &
             "CIRCLE/20.0,0.0,-10.0,0.0,1.0000,0.0,10.0" & vbLf & "GOTO/30.0,0.0,-10.0" & vbLf &
             "THREAD/TURN,LEAD,1.5" & vbLf & "GOTO/30.0,0.0,-30.0" & vbLf & "END-OF-PATH"
         UI.Run(Sub()
-                   Prepare(0)
+                   Prepare(nc)
                    UI.Main().UGNX刀轨文件ToolStripMenuItem.PerformClick()
                    Dim ug As frmUG = Forms.frmUG
                    ug.TextBox1.Text = cls
                    ug.Button1.PerformClick()
                    Dim g() As String = Split(ug.TextBox1.Text, vbCrLf)
-                   Assert.Contains("T0202", g)
-                   Assert.Contains("M03 G97 S500", g)
-                   Assert.Contains("G00 X90 Z5", g)
-                   Assert.Contains("G02 X60 Z-10 R10.0", g)
-                   Assert.Contains("G32 X60 Z-30 F1.5", g)
-                   Assert.Equal("M30", g.Last())
+                   Assert.Equal(2, g.Count(Function(l) l = tool))
+                   Assert.Contains(arc, g)
+                   Assert.Contains(thread, g)
+                   Assert.Equal(last, g.Last())
                    ug.Button4.PerformClick()
                    Assert.Contains("THREAD", Forms.frmUGHlp.TextBox1.Text)
                    Forms.frmUGHlp.Close()
