@@ -12,6 +12,7 @@ Public Class ProgramTests
     Public Sub Gsk980ProgramRunsMovesCycleSubprogramAndVariable(ByVal nc As Integer)
         UI.Run(Sub()
                    MdlVar.hzV(1) = 0
+                   myCal_2010.vMark = Nothing
                    RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
                               "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
                               "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
