@@ -76,6 +76,7 @@ Public Class MoreProgramTests
     <Fact>
     Public Sub Gsk928ProgramRunsG33AndRepeatedSubprogramCalls()
         UI.Run(Sub()
+                   moveType.Fm = 0
                    RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
                               "G00 X80 Z0" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf & "G00 X90" & vbLf & "M02" & vbLf &
                               "N100 G01 W-1 F100" & vbLf & "M99")
@@ -121,6 +122,7 @@ Public Class Gsk928TEaProgramTests
     <Fact>
     Public Sub VariableLoopAroundCycleArcAndThreadRuns()
         UI.Run(Sub()
+                   moveType.Fm = 0
                    RunProgram(8, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "r1=0" & vbLf & "N10 r1=r1+1" & vbLf & "G90 X80 Z-10 F100" & vbLf &
                               "if (r1 < 3) then P10" & vbLf & "G01 X70 Z-10" & vbLf & "G02 X80 Z-15 R5" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
                               "G00 X90 Z30" & vbLf & "M02")
