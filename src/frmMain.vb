@@ -247,6 +247,9 @@ Public Class frmMain
         frmPrg1.prgLines = Nothing
         frmPrg1.prgLns = Nothing
         hzV = Nothing
+        ' End below skips the application's own save on shutdown, so the settings (the NC system
+        ' chosen in frmLathe) are saved here.
+        My.Settings.Save()
         Me.Dispose()
         Me.Close()
         End
