@@ -10,6 +10,7 @@ Imports System.Threading
 Public Module UI
     Private host As Form
     Public Messages As New List(Of String)
+    Private pending As New Queue(Of Action)
 
     Public Sub Run(ByVal body As Action)
         If host Is Nothing Then start()
@@ -22,6 +23,15 @@ Public Module UI
                                    End Try
                                End Sub))
         If err IsNot Nothing Then Throw New TargetInvocationException(err)
+    End Sub
+
+    ''' <summary>
+    ''' Steps for a user's clicks while a run or a wait pumps messages, one step a timer tick.
+    ''' </summary>
+    Public Sub Later(ByVal ParamArray steps() As Action)
+        For Each s As Action In steps
+            pending.Enqueue(s)
+        Next
     End Sub
 
     ''' <summary>
@@ -59,5 +69,6 @@ Public Module UI
                 f.Close()
             End If
         Next
+        If pending.Count > 0 Then pending.Dequeue()()
     End Sub
 End Module

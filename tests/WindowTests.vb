@@ -21,6 +21,7 @@ Public Class WindowTests
                    Assert.NotEqual(Color.Black.ToArgb(), frmMain.bm.GetPixel(x + 2, y).ToArgb())
                    f.Command1.PerformClick()
                    Assert.True(frmMain.Lref > 0 And frmMain.Dref > 50)
+                   Assert.Equal(frmMain.Dref, CSng(f.txtDnow.Text), 2)
                    f.m11.PerformClick()
                    blank.TextBox1.Text = "85" : blank.TextBox2.Text = "200" : blank.TextBox3.Text = "80" : blank.TextBox4.Text = "150"
                    blank.Button1.PerformClick()
@@ -44,7 +45,12 @@ Public Class WindowTests
                        Assert.Equal("90度内孔刀", ClsTool.selTools(0))
                        Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 40, y - 5).ToArgb())
                        Assert.NotEqual(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, y + 20).ToArgb())
+                       ' 后刀架 draws the tool mirrored about the spindle axis.
+                       Forms.frmLathe.Option2.Checked = True
+                       chooseT01("90度外园刀")
+                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, CInt(2 * frmMain.offHD * frmMain.per) - y - 20).ToArgb())
                    Finally
+                       Forms.frmLathe.Option1.Checked = True
                        chooseT01("90度外园刀")
                        Forms.frmLathe.RadioButton3.Checked = True
                    End Try

@@ -1,0 +1,183 @@
+Imports System.ComponentModel
+Imports System.Reflection
+
+Public Class MainWindowTests
+    Private Shared Sub raise(ByVal target As Object, ByVal onEvent As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
+    End Sub
+
+    Private Shared Function typeProgram(ByVal text As String, ByVal mode As RadioButton) As frmPrg
+        Dim f As frmMain = UI.Main()
+        f.mf1.PerformClick()
+        f.frmPrg1.prgFileName = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        f.frmPrg1.TextBox1.Text = text
+        f.frmPrg1.Button2.PerformClick()
+        mode.Checked = True
+        Return f.frmPrg1
+    End Function
+
+    <Fact>
+    Public Sub ManualModeArrowKeysMoveTheToolHalfAMillimetreOrTwoWithShift()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   f._Option1_0.Checked = True
+                   Dim d0 As Single = moveType.Dnow, l0 As Single = moveType.Lnow
+                   raise(f, "OnKeyDown", New KeyEventArgs(Keys.Down))
+                   raise(f, "OnKeyDown", New KeyEventArgs(Keys.Left))
+                   Assert.Equal(l0, moveType.Lnow)
+                   raise(f, "OnKeyDown", New KeyEventArgs(Keys.Left))
+                   Assert.Equal(l0 - 0.5F, moveType.Lnow, 3)
+                   raise(f, "OnKeyDown", New KeyEventArgs(Keys.Up))
+                   raise(f, "OnKeyDown", New KeyEventArgs(Keys.Up Or Keys.Shift))
+                   Assert.Equal(d0 - 2, moveType.Dnow, 3)
+                   Assert.Equal(moveType.Lnow, CSng(f.txtLnow.Text), 3)
+                   Assert.Equal(moveType.Dnow, CSng(f.txtDnow.Text), 3)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SingleStepRunsOneBlockForEachPress()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   Dim prg As frmPrg = typeProgram("G00 X90 Z5" & vbLf & "G00 X80 Z0" & vbLf & "G00 X70 Z-5" & vbLf & "M30", f._Option1_2)
+                   Dim seen As New List(Of Single)
+                   Dim stepper As Action = Nothing
+                   ' A press is made only while the run waits between blocks.
+                   stepper = Sub()
+                                 If prg.Waiting AndAlso moveType.Lnow = moveType.Lnext Then
+                                     seen.Add(moveType.Lnow)
+                                     f.Command4.PerformClick()
+                                 End If
+                                 If seen.Count < 3 Then UI.Later(stepper)
+                             End Sub
+                   UI.Later(stepper)
+                   f.Command4.PerformClick()
+                   Assert.Equal(New Single() {5, 0, -5}, seen.ToArray())
+                   Assert.Contains("程序运行结束！", f.TextBox2.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PauseHoldsTheRunAndContinueResumesIt()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   Dim held As New List(Of String)
+                   UI.Later(Sub() f.Command6.PerformClick(),
+                            Sub() held.Add(f.txtLnow.Text),
+                            Sub() held.Add(f.txtLnow.Text),
+                            Sub() held.Add(f.Command6.Text),
+                            Sub() f.Command6.PerformClick())
+                   f.Command4.PerformClick()
+                   Assert.Equal(held(0), held(1))
+                   Assert.Equal("继续", held(2))
+                   Assert.Equal("暂停", f.Command6.Text)
+                   Assert.Contains("程序运行结束！", f.TextBox2.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EmergencyStopEndsTheRunAndReleaseClosesTheProgram()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   Dim prg As frmPrg = typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   UI.Later(Sub() f.Command3.PerformClick())
+                   f.Command4.PerformClick()
+                   Assert.Contains("程序紧急停止！", f.TextBox2.Text)
+                   Assert.True(moveType.Lnow > -150)
+                   Assert.Equal("恢复", f.Command3.Text)
+                   f.Command3.PerformClick()
+                   Assert.Equal("急停", f.Command3.Text)
+                   Assert.True(prg.IsDisposed)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ResetStopsTheRunAtTheNextBlock()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   UI.Later(Sub() f.Button1.PerformClick())
+                   f.Command4.PerformClick()
+                   Assert.Contains("系统复位！", f.TextBox2.Text)
+                   Assert.NotEqual(20.0F, moveType.Lnow)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ClearDrawingEmptiesThePictureAndRightClickShowsTheCursorsXZ()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   UI.Messages.Clear()
+                   ' The blank's right end face on the spindle axis is X0 Z0.
+                   raise(f.PictureBox1, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, CInt(frmMain.offL * frmMain.per), CInt(frmMain.offHD * frmMain.per), 0))
+                   Dim xz() As String = UI.Messages.Last().Split("："c, "；"c)
+                   Assert.Equal(0, CSng(xz(1)), 0)
+                   Assert.Equal(0, CSng(xz(3)), 0)
+                   f.m13.PerformClick()
+                   Assert.Null(f.PictureBox1.Image)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EditorRefusesAnInvalidCodeSavesOpensEditsAndDeletes()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   UI.Messages.Clear()
+                   Dim prg As frmPrg = typeProgram("G00 X90 Z5" & vbLf & "G05 X10" & vbLf & "M30", f._Option1_3)
+                   Assert.NotEmpty(UI.Messages.Where(Function(m) m.StartsWith("无效G指令：G05")))
+                   Assert.False(IO.File.Exists(prg.prgFileName))
+                   prg.TextBox1.Text = "G00 X90 Z5" & vbLf & "G01 X80 Z-10 F100" & vbLf & "M30"
+                   prg.Button2.PerformClick()
+                   Dim saved As String = IO.File.ReadAllText(prg.prgFileName)
+                   Assert.Equal("G00 X90 Z5" & vbCrLf & "G01 X80 Z-10 F100" & vbCrLf & "M30", saved)
+                   ' 选择或编辑已有文件: the file is read back with the same encoding choice.
+                   f.mf2.PerformClick()
+                   Dim opened As frmPrg = f.frmPrg1
+                   opened.OpenFileDialog1.FileName = prg.prgFileName
+                   raise(opened.OpenFileDialog1, "OnFileOk", New CancelEventArgs())
+                   Assert.Equal(saved, opened.TextBox1.Text)
+                   Assert.Equal("当前文件:" & IO.Path.GetFileName(prg.prgFileName), opened.Text)
+                   Assert.True(opened.TextBox1.ReadOnly)
+                   opened.Button1.PerformClick()
+                   opened.TextBox1.Text &= vbLf & "G00 X100"
+                   opened.Button2.PerformClick()
+                   Assert.Contains("G00 X100", IO.File.ReadAllText(prg.prgFileName))
+                   opened.Button4.PerformClick()
+                   Assert.False(IO.File.Exists(prg.prgFileName))
+                   Assert.Equal("", opened.TextBox1.Text)
+               End Sub)
+    End Sub
+
+    <Theory>
+    <InlineData("G01演示")>
+    <InlineData("G01园锥演示")>
+    <InlineData("G01倒角演示")>
+    <InlineData("G02演示")>
+    <InlineData("G03演示")>
+    <InlineData("G02/G03倒园演示")>
+    <InlineData("单一固定循环演示")>
+    Public Sub DemoProgramRunsOverTheBlank(ByVal demo As String)
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   f.gnrl.PerformClick()
+                   Dim demos As simperG = Forms.simperG
+                   demos.ListBox1.SelectedItem = demo
+                   demos.Button1.PerformClick()
+                   f._Option1_3.Checked = True
+                   f.Command4.PerformClick()
+                   Assert.Contains("程序运行结束！", f.TextBox2.Text)
+                   Assert.Equal(90.0F, CSng(f.txtDnow.Text), 2)
+                   Assert.Equal(50.0F, CSng(f.txtLnow.Text), 2)
+                   demos.Close()
+               End Sub)
+    End Sub
+End Class
