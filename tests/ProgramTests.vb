@@ -11,14 +11,15 @@ Public Class ProgramTests
     <InlineData(6)>
     Public Sub Gsk980ProgramRunsMovesCycleSubprogramAndVariable(ByVal nc As Integer)
         UI.Run(Sub()
-                   MdlVar.hzV(1) = 0
+                   MdlVar.hzV(1) = 0 : MdlVar.hzV(2) = 0
                    myCal_2010.vMark = Nothing
                    RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
                               "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
                               "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
-                              "O0001", "G00 X95 Z10" & vbLf & "M99")
+                              "O0001", "G00 X95 Z10" & vbLf & "#2=7" & vbLf & "M99")
                    assertEnd(100, 50)
                    Assert.Equal(40.0F, MdlVar.hzV(1))
+                   Assert.Equal(7.0F, MdlVar.hzV(2))
                End Sub)
     End Sub
 End Class
@@ -107,10 +108,12 @@ Public Class MoreProgramTests
     Public Sub SiemensProgramRunsParameterLinesLoopAndSingleAxisBlocks()
         UI.Run(Sub()
                    UI.Messages.Clear()
-                   RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "R2=0" & vbLf & "MA1: R2=R2+1" & vbLf & "IF R2 < 3 GOTOB MA1" & vbLf &
-                              "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2")
+                   Dim prg As frmPrg = RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "R2=0" & vbLf & "MA1: R2=R2+1" & vbLf & "IF R2 < 3 GOTOB MA1" & vbLf &
+                              "M3 S500" & vbLf & "_CNAME=""KONT""" & vbLf & "R105=1 R106=0.5 R108=2 R109=0 R110=1 R111=0.2" & vbLf & "LCYC95" & vbLf &
+                              "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2",
+                              "KONT.SPF", "G1 X40 Z0" & vbLf & "Z-30" & vbLf & "X86")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
-                   Assert.Empty(UI.Messages.Where(Function(m) m.StartsWith("子程序")))
+                   Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
                    Assert.Equal(40.0F, MdlVar.hzV(1))
                    Assert.Equal(3.0F, MdlVar.hzV(2))
                    Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)

@@ -45,6 +45,13 @@ Public Class WindowTests
                        Assert.Equal("90度内孔刀", ClsTool.selTools(0))
                        Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 40, y - 5).ToArgb())
                        Assert.NotEqual(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, y + 20).ToArgb())
+                       ' An MDI block T0202 changes the drawn tool to station 2's thread tool.
+                       f._Option1_1.Checked = True
+                       f.TextBox1.Text = "T0202"
+                       f.Command4.PerformClick()
+                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x - 3, y + 20).ToArgb())
+                       f.TextBox1.Text = "T0101"
+                       f.Command4.PerformClick()
                        ' 后刀架 draws the tool mirrored about the spindle axis.
                        Forms.frmLathe.Option2.Checked = True
                        chooseT01("90度外园刀")
