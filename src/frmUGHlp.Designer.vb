@@ -23,17 +23,18 @@ Partial Class frmUGHlp
         '
         Me.TextBox1.Location = New System.Drawing.Point(0, 0)
         Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(480, 420)
+        Me.TextBox1.Size = New System.Drawing.Size(640, 420)
         Me.TextBox1.TabIndex = 0
         Me.TextBox1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TextBox1.Multiline = True
         Me.TextBox1.ReadOnly = True
         Me.TextBox1.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.TextBox1.TabStop = False
         '
         'frmUGHlp
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(480, 420)
+        Me.ClientSize = New System.Drawing.Size(640, 420)
         Me.Controls.Add(Me.TextBox1)
         Me.Name = "frmUGHlp"
         Me.Text = "UG NX刀轨文件转换帮助"
