@@ -302,6 +302,9 @@ Public Class ClsG71_Sms
 
          Dim mPLns() As String
          mPLns = Split(frmMain.frmPrg_sub.prgLines, vbNewLine)
+         ' The contour file is only read here; left in frmPrg_sub, a later 运行 in 单段 would run it
+         ' as a program of its own.
+         frmMain.frmPrg_sub = Nothing
 
          Dim i As Short
          ReDim G71Data_1(UBound(mPLns))

@@ -28,6 +28,15 @@ Public Module Lathe
     End Sub
 
     ''' <summary>
+    ''' Chooses a mode (手动, MDI, 单段, 自动) as a click does, also when it is chosen already:
+    ''' the choice enables 运行.
+    ''' </summary>
+    Public Sub SelectMode(ByVal mode As RadioButton)
+        mode.Checked = False
+        mode.Checked = True
+    End Sub
+
+    ''' <summary>
     ''' Saves the program (and any subprograms, name and text) in a new folder and runs it in the
     ''' 自动 mode. Returns the program window.
     ''' </summary>
@@ -44,7 +53,7 @@ Public Module Lathe
         prg.prgFileName = IO.Path.Combine(dir, "main.cnc")
         prg.TextBox1.Text = text
         prg.Button2.PerformClick()
-        f._Option1_3.Checked = True
+        SelectMode(f._Option1_3)
         f.Command4.PerformClick()
         Return prg
     End Function

@@ -12,7 +12,7 @@ Public Class MainWindowTests
         f.frmPrg1.prgFileName = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         f.frmPrg1.TextBox1.Text = text
         f.frmPrg1.Button2.PerformClick()
-        mode.Checked = True
+        SelectMode(mode)
         Return f.frmPrg1
     End Function
 
@@ -21,7 +21,7 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   f._Option1_0.Checked = True
+                   SelectMode(f._Option1_0)
                    Dim d0 As Single = moveType.Dnow, l0 As Single = moveType.Lnow
                    raise(f, "OnKeyDown", New KeyEventArgs(Keys.Down))
                    raise(f, "OnKeyDown", New KeyEventArgs(Keys.Left))
@@ -43,14 +43,17 @@ Public Class MainWindowTests
                    Dim f As frmMain = UI.Main()
                    Dim prg As frmPrg = typeProgram("G00 X90 Z5" & vbLf & "G00 X80 Z0" & vbLf & "G00 X70 Z-5" & vbLf & "M30", f._Option1_2)
                    Dim seen As New List(Of Single)
-                   Dim stepper As Action = Nothing
-                   ' A press is made only while the run waits between blocks.
+                   Dim stepper As Action = Nothing, ticks As Integer = 0
+                   ' A press is made only while the run waits between blocks; a run still going
+                   ' after 30 s is stopped with 急停.
                    stepper = Sub()
+                                 ticks += 1
                                  If prg.Waiting AndAlso moveType.Lnow = moveType.Lnext Then
                                      seen.Add(moveType.Lnow)
                                      f.Command4.PerformClick()
                                  End If
-                                 If seen.Count < 3 Then UI.Later(stepper)
+                                 If seen.Count = 3 Then Exit Sub
+                                 If ticks > 600 Then f.Command3.PerformClick() : f.Command3.PerformClick() Else UI.Later(stepper)
                              End Sub
                    UI.Later(stepper)
                    f.Command4.PerformClick()
@@ -172,7 +175,7 @@ Public Class MainWindowTests
                    Dim demos As simperG = Forms.simperG
                    demos.ListBox1.SelectedItem = demo
                    demos.Button1.PerformClick()
-                   f._Option1_3.Checked = True
+                   SelectMode(f._Option1_3)
                    f.Command4.PerformClick()
                    Assert.Contains("程序运行结束！", f.TextBox2.Text)
                    Assert.Equal(90.0F, CSng(f.txtDnow.Text), 2)

@@ -61,7 +61,7 @@ Public Class MoreProgramTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   f._Option1_1.Checked = True
+                   SelectMode(f._Option1_1)
                    f.TextBox1.Text = "G01 X40 Z-10 F100"
                    f.Command4.PerformClick()
                    Assert.Equal(40.0F, CSng(f.txtDnow.Text), 2)

@@ -35,27 +35,31 @@ Public Class WindowTests
                    Dim f As frmMain = UI.Main()
                    Forms.frmLathe.RadioButton1.Checked = True
                    Try
+                       ' Station 1 is the current tool.
+                       SelectMode(f._Option1_1)
+                       f.TextBox1.Text = "T0101"
+                       f.Command4.PerformClick()
                        f.Command1.PerformClick()
                        Dim x As Integer = CInt((frmMain.Lref + frmMain.offL) * frmMain.per)
                        Dim y As Integer = CInt((frmMain.Dref / 2 + frmMain.offHD) * frmMain.per)
                        ' The turning tool's body runs away from the axis, the boring bar's along Z.
                        chooseT01("90度外园刀")
-                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, y + 20).ToArgb())
+                       Assert.True(red(x + 5, y + 20), "turning tool")
                        chooseT01("90度内孔刀")
                        Assert.Equal("90度内孔刀", ClsTool.selTools(0))
-                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 40, y - 5).ToArgb())
-                       Assert.NotEqual(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, y + 20).ToArgb())
+                       Assert.True(red(x + 40, y - 5), "boring bar")
+                       Assert.False(red(x + 5, y + 20), "turning tool erased")
                        ' An MDI block T0202 changes the drawn tool to station 2's thread tool.
-                       f._Option1_1.Checked = True
+                       SelectMode(f._Option1_1)
                        f.TextBox1.Text = "T0202"
                        f.Command4.PerformClick()
-                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x - 3, y + 20).ToArgb())
+                       Assert.True(red(x - 3, y + 20), "thread tool")
                        f.TextBox1.Text = "T0101"
                        f.Command4.PerformClick()
                        ' 后刀架 draws the tool mirrored about the spindle axis.
                        Forms.frmLathe.Option2.Checked = True
                        chooseT01("90度外园刀")
-                       Assert.Equal(Color.Red.ToArgb(), frmMain.bm.GetPixel(x + 5, CInt(2 * frmMain.offHD * frmMain.per) - y - 20).ToArgb())
+                       Assert.True(red(x + 5, CInt(2 * frmMain.offHD * frmMain.per) - y - 20), "rear post")
                    Finally
                        Forms.frmLathe.Option1.Checked = True
                        chooseT01("90度外园刀")
@@ -63,6 +67,10 @@ Public Class WindowTests
                    End Try
                End Sub)
     End Sub
+
+    Private Shared Function red(ByVal x As Integer, ByVal y As Integer) As Boolean
+        Return frmMain.bm.GetPixel(x, y).ToArgb() = Color.Red.ToArgb()
+    End Function
 
     Private Shared Sub chooseT01(ByVal tool As String)
         UI.Main().m12.PerformClick()
@@ -130,6 +138,10 @@ Public Class WindowTests
                    Assert.Contains("THREAD", Forms.frmUGHlp.TextBox1.Text)
                    Forms.frmUGHlp.Close()
                    ug.Close()
+                   ' The converted program is accepted by the formatter and runs to its end.
+                   RunProgram(nc, Join(g, vbLf))
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(-30.0F, CSng(UI.Main().txtLnow.Text), 2)
                End Sub)
     End Sub
 End Class
