@@ -29,6 +29,7 @@ set -e
 rmdir "$box" 2>/dev/null || true
 line=$(grep -E '^=== TEST EXECUTION SUMMARY ===' -A3 "$box.log" | grep -E 'Total: ' | tail -1)
 rm -f "$box.log"
+[ -n "$line" ] || { echo "0 passed, 1 failed"; exit 1; }
 total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
 failed=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
 skipped=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
