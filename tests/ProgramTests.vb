@@ -75,15 +75,18 @@ Public Class MoreProgramTests
     End Sub
 
     <Fact>
-    Public Sub Gsk928ProgramRunsG33AndRepeatedSubprogramCalls()
+    Public Sub Gsk928ProgramRunsThreadCycleArcAndRepeatedSubprogramCalls()
         UI.Run(Sub()
                    moveType.Fm = 0
-                   RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
+                   UI.Messages.Clear()
+                   Dim prg As frmPrg = RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
+                              "G00 X60 Z2" & vbLf & "G90 X55 Z-10 F100" & vbLf & "G01 X70 Z-10" & vbLf & "G03 X80 Z-15 R5" & vbLf &
                               "G00 X80 Z0" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf & "G00 X90" & vbLf & "M02" & vbLf &
                               "N100 G01 W-1 F100" & vbLf & "M99")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(90.0F, CSng(UI.Main().txtDnow.Text), 2)
                    Assert.Equal(-4.0F, CSng(UI.Main().txtLnow.Text), 2)
+                   Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
                    Assert.Equal(2.0F, moveType.Fm)
                End Sub)
     End Sub
