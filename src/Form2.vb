@@ -23,6 +23,11 @@ Public Class Form2
         frmMain.offL_0 = frmMain.bLn
         frmMain.offL = frmMain.offL_0
         frmMain.drawWk()
+        ' With the NC system started, homing is allowed once the blank is set.
+        If frmMain.Ready Then
+            frmMain.Command1.Enabled = True
+            frmMain.Command1.BackColor = Color.Lime
+        End If
         Me.Hide()
     End Sub
 
