@@ -40,12 +40,14 @@ Public Class ClsTool
     ''' from the tip at (0, 0), the body away from the spindle axis (positive Y) on the front post.
     ''' </summary>
     Public Sub New()
-        Dim h As Single = tL2 * Math.Tan(pi / 6), bar As Single = 2 * tL1, r As Single = drD / 2
+        ' h and t: half-widths of the 60 degree points, at depths tL2 and 2 * tB1.
+        Dim h As Single = tL2 * Math.Tan(pi / 6), t As Single = 2 * tB1 * Math.Tan(pi / 6)
+        Dim bar As Single = 2 * tL1, r As Single = drD / 2
         setTool(0, 0, 0, tL2, tB1, tL2, tL1, tB3, tL1, tB3, tL2, 0, tB2, 0, 0)
         setTool(1, 0, 0, h, tL2, h, tL1, -h, tL1, -h, tL2, 0, 0, 0, 0)
         setTool(2, 0, 0, 2 * tB1, 0, 2 * tB1, tL2, tL2, tL2 + tB2, tL2, tL1, 0, tL1, 0, 0)
         setTool(3, 0, 0, tB2, -tB3, bar, -tB3, bar, -r, tB2, -r, 0, -tB1, 0, 0)
-        setTool(4, 0, 0, tB1 * Math.Tan(pi / 6) * 2, -2 * tB1, bar, -2 * tB1, bar, -r, -tB1, -r, -tB1 * Math.Tan(pi / 6) * 2, -2 * tB1, 0, 0)
+        setTool(4, 0, 0, t, -2 * tB1, bar, -2 * tB1, bar, -r, -tB1, -r, -t, -2 * tB1, 0, 0)
         setTool(5, 0, 0, -tL2, tB1, -tL2, tL1, -tB3, tL1, -tB3, tL2, 0, tB2, 0, 0)
         setTool(6, 0, 0, 2 * tB1, 0, 2 * tB1, -2 * tB2, bar, -2 * tB2, bar, -r, 0, -r, 0, 0)
         setTool(7, 0, 0, 0, 2 * tB1, tL2, 2 * tB1, tL2, tL1, 2 * tL2, tL1, 2 * tL2, 0, 0, 0)
