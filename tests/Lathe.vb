@@ -48,13 +48,22 @@ Public Module Lathe
         For i As Integer = 0 To subs.Length - 1 Step 2
             IO.File.WriteAllText(IO.Path.Combine(dir, subs(i)), subs(i + 1).Replace(vbLf, vbCrLf))
         Next
-        f.mf1.PerformClick()
-        Dim prg As frmPrg = f.frmPrg1
-        prg.prgFileName = IO.Path.Combine(dir, "main.cnc")
-        prg.TextBox1.Text = text
-        prg.Button2.PerformClick()
-        SelectMode(f._Option1_3)
+        Dim prg As frmPrg = TypeProgram(text, f._Option1_3, IO.Path.Combine(dir, "main.cnc"))
         f.Command4.PerformClick()
         Return prg
+    End Function
+
+    ''' <summary>
+    ''' Types the program in a new program window, saves it (to a new temporary file when no name
+    ''' is given) and chooses the mode.
+    ''' </summary>
+    Public Function TypeProgram(ByVal text As String, ByVal mode As RadioButton, Optional ByVal fileName As String = Nothing) As frmPrg
+        Dim f As frmMain = UI.Main()
+        f.mf1.PerformClick()
+        f.frmPrg1.prgFileName = If(fileName, IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()))
+        f.frmPrg1.TextBox1.Text = text
+        f.frmPrg1.Button2.PerformClick()
+        SelectMode(mode)
+        Return f.frmPrg1
     End Function
 End Module

@@ -6,16 +6,6 @@ Public Class MainWindowTests
         target.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
     End Sub
 
-    Private Shared Function typeProgram(ByVal text As String, ByVal mode As RadioButton) As frmPrg
-        Dim f As frmMain = UI.Main()
-        f.mf1.PerformClick()
-        f.frmPrg1.prgFileName = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-        f.frmPrg1.TextBox1.Text = text
-        f.frmPrg1.Button2.PerformClick()
-        SelectMode(mode)
-        Return f.frmPrg1
-    End Function
-
     <Fact>
     Public Sub ManualModeArrowKeysMoveTheToolHalfAMillimetreOrTwoWithShift()
         UI.Run(Sub()
@@ -41,7 +31,7 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   Dim prg As frmPrg = typeProgram("G00 X90 Z5" & vbLf & "G00 X80 Z0" & vbLf & "G00 X70 Z-5" & vbLf & "M30", f._Option1_2)
+                   Dim prg As frmPrg = TypeProgram("G00 X90 Z5" & vbLf & "G00 X80 Z0" & vbLf & "G00 X70 Z-5" & vbLf & "M30", f._Option1_2)
                    Dim seen As New List(Of Single)
                    Dim stepper As Action = Nothing, ticks As Integer = 0
                    ' A press is made only while the run waits between blocks; a run still going
@@ -67,7 +57,7 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   TypeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
                    Dim held As New List(Of String)
                    UI.Later(Sub() f.Command6.PerformClick(),
                             Sub() held.Add(f.txtLnow.Text),
@@ -87,7 +77,7 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   Dim prg As frmPrg = typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   Dim prg As frmPrg = TypeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
                    UI.Later(Sub() f.Command3.PerformClick())
                    f.Command4.PerformClick()
                    Assert.Contains("程序紧急停止！", f.TextBox2.Text)
@@ -104,7 +94,7 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   typeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
+                   TypeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
                    UI.Later(Sub() f.Button1.PerformClick())
                    f.Command4.PerformClick()
                    Assert.Contains("系统复位！", f.TextBox2.Text)
@@ -134,7 +124,7 @@ Public Class MainWindowTests
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
                    UI.Messages.Clear()
-                   Dim prg As frmPrg = typeProgram("G00 X90 Z5" & vbLf & "G05 X10" & vbLf & "M30", f._Option1_3)
+                   Dim prg As frmPrg = TypeProgram("G00 X90 Z5" & vbLf & "G05 X10" & vbLf & "M30", f._Option1_3)
                    Assert.NotEmpty(UI.Messages.Where(Function(m) m.StartsWith("无效G指令：G05")))
                    Assert.False(IO.File.Exists(prg.prgFileName))
                    prg.TextBox1.Text = "G00 X90 Z5" & vbLf & "G01 X80 Z-10 F100" & vbLf & "M30"
