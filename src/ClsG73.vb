@@ -55,6 +55,7 @@ Public Class ClsG73
         Stemp = frmMain.frmPrg1.runNumber
         ' Resume after the cycle's end block.
         frmMain.frmPrg1.runNumber = endN
+        outG71 = True
 
     End Sub
 

@@ -284,7 +284,8 @@ Public Class line_FanucNew
                 Exit Sub
         End Select
 
-        ' G73, G75 and G76 clear G7X after running, so each runs only once per line that sets it.
+        ' G75 and G76 clear G7X after running, so each runs only once per line that sets it; G73
+        ' keeps it for G70, and its out flag stops a second run.
         Select Case G7X
             Case 71
                 If Not isG70 And Not ClsG71_980TDb.outG71 Then
@@ -296,10 +297,9 @@ Public Class line_FanucNew
                     clsG72_1.main()
                 End If
             Case 73
-                If Not isG70 Then
+                If Not isG70 And Not ClsG71.outG71 Then
                     clsG73_1.main()
                 End If
-                G7X = 0
             Case 75
                 Dim clsG75 As New ClsG75
                 clsG75.main()

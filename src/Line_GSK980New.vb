@@ -111,15 +111,14 @@ Public Class Line_GSK980New
                 doG50() : Exit Sub
         End Select
 
-        ' G71 and G72 keep G7X for the G70 that follows; their out flags stop a second run.
+        ' G71, G72 and G73 keep G7X for the G70 that follows; their out flags stop a second run.
         Select Case G7X
             Case 71
                 If Not isG70 And Not ClsG71_980TDb.outG71 Then clsG71_1a.main()
             Case 72
                 If Not isG70 And Not ClsG71.outG72 Then clsG72_1.main()
             Case 73
-                If Not isG70 Then clsG73_1.main()
-                G7X = 0
+                If Not isG70 And Not ClsG71.outG71 Then clsG73_1.main()
             Case 75, 76
                 If G7X = 75 Then
                     Dim clsG75_1 As New ClsG75

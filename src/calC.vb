@@ -20,7 +20,7 @@ Public Class calC
         Angm = ADR1.Ang
         ' A chord longer than the diameter has no centre; the function then returns Nothing with
         ' dataErr set, so callers must check before indexing.
-        If ADR1.Lth > 2 * R Then
+        If Math.Abs(ADR1.Lth) > 2 * R Then
             MsgBox("园弧数据错误，请检查！")
             dataErr = True
             Exit Function

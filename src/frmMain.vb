@@ -717,6 +717,7 @@ part1:
         Line_GSK980New.isG70 = False
         Line_GSK980New.G7X = 0
         ClsG71_980TDb.outG71 = False
+        ClsG71.outG71 = False
         ClsG71.outG72 = False
         subprgSms = False
     End Sub
@@ -734,6 +735,8 @@ part1:
 
         Esp = True
         m_Pause = False
+        Command6.Text = "暂停"
+        Command6.BackColor = Color.Pink
 
         resetMark()
     End Sub

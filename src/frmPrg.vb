@@ -123,15 +123,12 @@ FileSaveErr:
     End Sub
 
     ''' <summary>
-    ''' Runs only when the dialog is confirmed. The text is written through the fixed file number 1,
-    ''' which must not already be open elsewhere.
+    ''' Runs only when the dialog is confirmed. The text is written in the chosen encoding, as 保存 does.
     ''' </summary>
     Private Sub SaveFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         On Error GoTo FileSaveErr
         prgFileName = SaveFileDialog1.FileName
-        FileOpen(1, prgFileName, OpenMode.Binary)
-        FilePut(1, TextBox1.Text)
-        FileClose(1)
+        My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, IIf(RadioButton1.Checked, System.Text.Encoding.Default, System.Text.Encoding.UTF8))
         MsgBox("程序已保存在" & prgFileName)
         prgLines = TextBox1.Text
         ' The window title shows only the file name, without the folder.

@@ -331,10 +331,7 @@ Public Class frmUG
 
     Private Sub SaveFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         Dim FileName As String = SaveFileDialog1.FileName
-        FileOpen(1, FileName, OpenMode.Binary)
-        Dim data As String = TextBox1.Text
-        FilePut(1, data)
-        FileClose(1)
+        My.Computer.FileSystem.WriteAllText(FileName, TextBox1.Text, False, System.Text.Encoding.Default)
         MsgBox("程序已保存在" & FileName)
     End Sub
 

@@ -346,6 +346,7 @@ Public Class moveType
         Dim f() As Single
 
         f = calC.calCircle(Dnow, Dnext, Lnow, Lnext, Rc, dr)
+        If dataErr Then Exit Sub
 
         ' f(1) is on the radius scale. drawR adds the arc offset to it and doubles the sum.
         poL = f(0)

@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 ''' <summary>
 ''' The steps a user takes before a run, through the program's own windows: NC system in
 ''' 设置机床及数控系统, blank 85/200/80/150 in 设置毛坯及工件坐标系, NC start, tool to the reference
@@ -52,6 +54,24 @@ Public Module Lathe
         f.Command4.PerformClick()
         Return prg
     End Function
+
+    ''' <summary>
+    ''' Answers the next save dialog as a user does: types the full file name and presses 保存. The
+    ''' question whether to replace an existing file is left out, as if answered yes.
+    ''' </summary>
+    Public Sub SaveAs(ByVal dialog As SaveFileDialog, ByVal fileName As String)
+        dialog.OverwritePrompt = False
+        Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim answer As Action = Nothing
+        ' The press is posted, not made in the timer's tick, so the message box it brings is answered.
+        answer = Sub()
+                     Dim form As Form = GetType(FileDialog).GetField("form", flags).GetValue(dialog)
+                     If Not form.Visible Then UI.Later(answer) : Exit Sub
+                     CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = fileName
+                     form.BeginInvoke(New Action(AddressOf CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick))
+                 End Sub
+        UI.Later(answer)
+    End Sub
 
     ''' <summary>
     ''' Types the program in a new program window, saves it (to a new temporary file when no name

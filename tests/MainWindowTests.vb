@@ -90,15 +90,16 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub ResetStopsTheRunAtTheNextBlock()
+    Public Sub ResetDuringAPauseStopsTheRunAndEndsThePause()
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
                    TypeProgram("G00 X70 Z2" & vbLf & "G01 Z-150 F10" & vbLf & "G00 X90 Z20" & vbLf & "M30", f._Option1_3)
-                   UI.Later(Sub() f.Button1.PerformClick())
+                   UI.Later(Sub() f.Command6.PerformClick(), Sub() f.Button1.PerformClick())
                    f.Command4.PerformClick()
                    Assert.Contains("系统复位！", f.TextBox2.Text)
                    Assert.NotEqual(20.0F, moveType.Lnow)
+                   Assert.Equal("暂停", f.Command6.Text)
                End Sub)
     End Sub
 

@@ -22,6 +22,34 @@ Public Class ProgramTests
                    Assert.Equal(7.0F, MdlVar.hzV(2))
                End Sub)
     End Sub
+
+    <Theory>
+    <InlineData(0)>
+    <InlineData(4)>
+    Public Sub PatternRepeatingCycleEndsAndG70FinishesItsContour(ByVal nc As Integer)
+        Dim cycle As String = "G00 X86 Z2" & vbLf & "G73 U3 W0 R3" & vbLf & "G73 P10 Q20 U4 W0 F100" & vbLf &
+            "N10 G00 X80" & vbLf & "G01 Z-30" & vbLf & "N20 X86" & vbLf
+        ' The blank (black) at Z-15, 1 mm outside the contour X80: within the 2 mm that the roughing leaves.
+        Dim material As Func(Of Boolean) = Function() frmMain.bm.GetPixel(CInt((frmMain.offL - 15) * frmMain.per), CInt((frmMain.offHD - 41) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
+        UI.Run(Sub()
+                   Prepare(nc)
+                   Dim f As frmMain = UI.Main()
+                   ' 正常速度 draws the cuts in the picture.
+                   Forms.frmLathe.RadioButton1.Checked = True
+                   Try
+                       TypeProgram(cycle & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
+                       f.Command4.PerformClick()
+                       assertEnd(100, 40)
+                       Assert.True(material())
+                       TypeProgram(cycle & "G70 P10 Q20" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
+                       f.Command4.PerformClick()
+                       assertEnd(100, 40)
+                       Assert.False(material())
+                   Finally
+                       Forms.frmLathe.RadioButton3.Checked = True
+                   End Try
+               End Sub)
+    End Sub
 End Class
 
 Public Class MoreProgramTests
@@ -57,7 +85,7 @@ Public Class MoreProgramTests
     End Sub
 
     <Fact>
-    Public Sub MdiBlockMovesTheToolAndThreadWithoutSpindleIsRefused()
+    Public Sub MdiBlockMovesTheToolAndThreadWithoutSpindleOrArcShorterThanItsChordIsRefused()
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
@@ -70,6 +98,11 @@ Public Class MoreProgramTests
                    f.TextBox1.Text = "G32 X40 Z-30 F2"
                    f.Command4.PerformClick()
                    Assert.Contains("车螺纹必须有适当的主轴转速。", UI.Messages)
+                   Assert.Equal(-10.0F, CSng(f.txtLnow.Text), 2)
+                   ' A chord of 30 along -Z has no arc of radius 5.
+                   f.TextBox1.Text = "G02 X40 Z-40 R5"
+                   f.Command4.PerformClick()
+                   Assert.Contains("园弧数据错误，请检查！", UI.Messages)
                    Assert.Equal(-10.0F, CSng(f.txtLnow.Text), 2)
                End Sub)
     End Sub

@@ -61,6 +61,8 @@ Public Module UI
     End Sub
 
     Private Sub answerBoxes(ByVal sender As Object, ByVal e As EventArgs)
+        ' A step is a user's action on what is open, so nothing is answered in its tick.
+        If pending.Count > 0 Then pending.Dequeue()() : Return
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
@@ -69,6 +71,5 @@ Public Module UI
                 f.Close()
             End If
         Next
-        If pending.Count > 0 Then pending.Dequeue()()
     End Sub
 End Module

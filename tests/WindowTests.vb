@@ -115,6 +115,35 @@ Public Class WindowTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SaveDialogWritesTheWholeTextInTheChosenEncodingOverALongerFile()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   f.mf1.PerformClick()
+                   Dim prg As frmPrg = f.frmPrg1
+                   prg.RadioButton2.Checked = True
+                   prg.TextBox1.Text = "(注释)" & vbLf & "G00 X90 Z5" & vbLf & "M30"
+                   IO.File.WriteAllText(path, New String("X"c, 500))
+                   SaveAs(prg.SaveFileDialog1, path)
+                   prg.Button2.PerformClick()
+                   Assert.Equal(path, prg.prgFileName)
+                   Assert.Contains("(注释)", prg.TextBox1.Text)
+                   Assert.Equal(prg.TextBox1.Text, IO.File.ReadAllText(path, Text.Encoding.UTF8))
+                   ' The UG window's save writes its G code the same way.
+                   f.UGNX刀轨文件ToolStripMenuItem.PerformClick()
+                   Dim ug As frmUG = Forms.frmUG
+                   ug.TextBox1.Text = "TOOLNO/1" & vbLf & "RAPID" & vbLf & "GOTO/45.0,0.0,5.0" & vbLf & "END-OF-PATH"
+                   ug.Button1.PerformClick()
+                   IO.File.WriteAllText(path, New String("X"c, 500))
+                   SaveAs(ug.SaveFileDialog1, path)
+                   ug.Button2.PerformClick()
+                   Assert.Equal(ug.TextBox1.Text, IO.File.ReadAllText(path, Text.Encoding.Default))
+                   ug.Close()
+               End Sub)
+    End Sub
+
     <Theory>
     <InlineData(0, "T0202", "G02 X60 Z-10 R10.0", "G32 X60 Z-30 F1.5", "M30")>
     <InlineData(3, "T2 D2", "G2 X60 Z-10 CR=10.0", "G33 X60 Z-30 K1.5", "M2")>
