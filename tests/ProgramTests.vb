@@ -37,7 +37,8 @@ Public Class ProgramTests
                    ' 正常速度 draws the cuts in the picture.
                    Forms.frmLathe.RadioButton1.Checked = True
                    Try
-                       TypeProgram(cycle & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
+                       ' Blocks after the cycle run once each, and the roughing is not started again.
+                       TypeProgram(cycle & "G00 X100 Z50" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
                        f.Command4.PerformClick()
                        assertEnd(100, 40)
                        Assert.True(material())
