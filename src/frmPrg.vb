@@ -105,13 +105,7 @@ Public Class frmPrg
             Return
         End If
 
-        If RadioButton1.Checked Then
-            ' ANSI writes with the system code page; UTF-8 writes with UTF8. The chosen encoding
-            ' must match the one used to read the file back.
-            My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, System.Text.Encoding.Default)
-        Else
-            My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, System.Text.Encoding.UTF8)
-        End If
+        writePrg()
         MsgBox("程序已保存在" & prgFileName)
         TextBox1.ReadOnly = True
         ' prgLines is refreshed only after a successful write, and runPrg executes prgLines, so
@@ -123,12 +117,25 @@ FileSaveErr:
     End Sub
 
     ''' <summary>
-    ''' Runs only when the dialog is confirmed. The text is written in the chosen encoding, as 保存 does.
+    ''' Writes the text to prgFileName, replacing the file, in the encoding chosen in the window.
+    ''' </summary>
+    Private Sub writePrg()
+        If RadioButton1.Checked Then
+            ' ANSI writes with the system code page; UTF-8 writes with UTF8. The chosen encoding
+            ' must match the one used to read the file back.
+            My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, System.Text.Encoding.Default)
+        Else
+            My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, System.Text.Encoding.UTF8)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs only when the dialog is confirmed. The text is written as 保存 writes it.
     ''' </summary>
     Private Sub SaveFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         On Error GoTo FileSaveErr
         prgFileName = SaveFileDialog1.FileName
-        My.Computer.FileSystem.WriteAllText(prgFileName, TextBox1.Text, False, IIf(RadioButton1.Checked, System.Text.Encoding.Default, System.Text.Encoding.UTF8))
+        writePrg()
         MsgBox("程序已保存在" & prgFileName)
         prgLines = TextBox1.Text
         ' The window title shows only the file name, without the folder.
