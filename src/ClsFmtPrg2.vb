@@ -191,17 +191,16 @@ naL:
                         InstrA = InstrA + n + 5
                     End If
                     If InstrA > 1 Then
+                        ' Only the text after WHILE is replaced, so the "LE" inside WHILE stays.
                         If Mid(strline(i), InstrA - 1, 1) <> " " Then
-                            strline(i) = Replace(strline(i), compare(j), " " & compare(j))
+                            strline(i) = Left(strline(i), n + 4) & Replace(strline(i), compare(j), " " & compare(j), n + 5)
                         End If
                         str1 = strline(i).Substring(n + 5)
                         InstrA = InStr(str1, compare(j))
                         If Mid(strline(i), InstrA + n + 5 + Len(compare(j)), 1) <> " " Then
                             ' Replace with a start position returns only the text from that
-                            ' position on, so the first n+4 characters are dropped; adding "WHILE"
-                            ' back rebuilds the line only when WHILE starts it (n = 1).
-                            strline(i) = Replace(strline(i), compare(j), compare(j) & " ", n + 5)
-                            strline(i) = "WHILE" & strline(i)
+                            ' position on, so the text up to and including WHILE is put back.
+                            strline(i) = Left(strline(i), n + 4) & Replace(strline(i), compare(j), compare(j) & " ", n + 5)
                         End If
                     End If
                 Next j

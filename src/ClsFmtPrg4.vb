@@ -90,24 +90,24 @@ Public Class ClsFmtPrg4
             ifpos = InStr(prgstr_array(i), "IF")
             whilepos = InStr(prgstr_array(i), "WHILE")
             '判断是否存在IF 关键字与 WHILE 关键字
-            If ifpos > 0 Then ifwhilepos = ifpos
+            If ifpos > 0 Then ifwhilepos = ifpos Else ifwhilepos = 0
             If whilepos > 0 Then ifwhilepos = whilepos
             If ifwhilepos > 0 Then
                 For j = 0 To UBound(compsplit)
                     '获取关系运算符的位置
-                    icompare = InStr(prgstr_array(i), compsplit(j))
-                    ' Requiring icompare > 4 puts the operator after at least "IF [" and keeps
-                    ' icompare-1 a valid column.
-                    If icompare > 4 And icompare < whilepos Then
+                    ' The search and the spacing start after the keyword and the character after
+                    ' it, so the "LE" inside WHILE is not taken as an operator.
+                    icompare = InStr(ifwhilepos + 5, prgstr_array(i), compsplit(j))
+                    If icompare > 4 Then
                         '如果关系运算符左边不是空格，则加上空格
                         If Mid(prgstr_array(i), icompare - 1, 1) <> " " Then
-                            prgstr_array(i) = Replace(prgstr_array(i), compsplit(j), " " & compsplit(j))
+                            prgstr_array(i) = Left(prgstr_array(i), ifwhilepos + 4) & Replace(prgstr_array(i), compsplit(j), " " & compsplit(j), ifwhilepos + 5)
                         End If
                         '重新获取关系运算符的字符位置
-                        icompare = InStr(prgstr_array(i), compsplit(j))
+                        icompare = InStr(ifwhilepos + 5, prgstr_array(i), compsplit(j))
                         '如果关系运算符右边不是空格，则加上空格
                         If Mid(prgstr_array(i), icompare + Len(compsplit(j)), 1) <> " " Then
-                            prgstr_array(i) = Replace(prgstr_array(i), compsplit(j), compsplit(j) & " ")
+                            prgstr_array(i) = Left(prgstr_array(i), ifwhilepos + 4) & Replace(prgstr_array(i), compsplit(j), compsplit(j) & " ", ifwhilepos + 5)
                         End If
                     End If
                 Next
@@ -160,6 +160,8 @@ Public Class ClsFmtPrg4
                                 ' Fields after ";" are not checked.
                                 Case ";"
                                     Exit For
+                                ' An empty field, from a doubled or trailing space, holds no code.
+                                Case ""
                                 Case "G"
                                     '检查G代码是否支持 
                                     checkG(Garray(part).Substring(1), i, part)

@@ -36,7 +36,7 @@ Public Class ClsFmtPrg8
     End Sub
 
     Public Function doSpace(ByRef fstr As String) As String
-        Dim i1 As Short
+        Dim i1 As Integer
         Dim i2 As Short
         Dim k As Short
         Dim l As Short
@@ -229,15 +229,16 @@ Public Class ClsFmtPrg8
                 For k3 = 0 To UBound(listComp)
                     mePos = InStr(strList(j3), listComp(k3))
                     ' Only comparators after "if " and before "then" get spaces. A line without
-                    ' "then" gives pPos = 0, so nothing changes on it.
+                    ' "then" gives pPos = 0, so nothing changes on it. A two-character comparator
+                    ' such as "<=" is kept together.
                     If mePos > 4 And mePos < pPos Then
 
-                        If Mid(strList(j3), mePos - 1, 1) <> " " Then
+                        If Mid(strList(j3), mePos - 1, 1) <> " " And InStr(compStr, Mid(strList(j3), mePos - 1, 1)) = 0 Then
                             strList(j3) = Replace(strList(j3), listComp(k3), " " & (listComp(k3)))
                         End If
 
                         mePos = InStr(strList(j3), listComp(k3))
-                        If Mid(strList(j3), mePos + Len(listComp(k3)), 1) <> " " Then
+                        If Mid(strList(j3), mePos + Len(listComp(k3)), 1) <> " " And InStr(compStr, Mid(strList(j3), mePos + Len(listComp(k3)), 1)) = 0 Then
                             strList(j3) = Replace(strList(j3), listComp(k3), listComp(k3) & " ")
                         End If
                     End If
@@ -257,7 +258,7 @@ Public Class ClsFmtPrg8
             If strList(i5) = "" Then
                 Continue For
             End If
-            If Left(strList(i5), 1) = "/" Or Left(strList(i5), 1) = ";" Then
+            If Left(strList(i5), 1) = "/" Or Left(strList(i5), 1) = ";" Or Left(strList(i5), 1) = "(" Then
                 Continue For
             End If
             ' Lines with "%", "if " or "=" are treated as macro or assignment lines and are not

@@ -47,9 +47,10 @@ Public Class ClsG65
     Private Sub doPv(ByVal i As Short)
         If Left(cmdLine(i + 1), 2) = "P#" Then
             Dim kk As Short
-            ' Only the last three characters are read, so a variable number above 999 is cut
-            ' short. Example: "P#205" gives kk = 205, TDa = 200 and Pnumber = 5.
-            kk = CInt(Right(cmdLine(i + 1), 3))
+            ' Only the last three digits are read, so a variable number above 999 is cut short.
+            ' "\" binds looser than "*", so TDa is kk \ 10000, which is 0: "P#105" gives
+            ' Pnumber = 105, the variable #105 as everywhere else.
+            kk = CInt(Right(cmdLine(i + 1).Substring(2), 3))
             TDa = kk \ 100 * 100 'Temp人工补偿号100及以上的系列，如#205
             Pnumber = kk - TDa       'Temp
         End If
@@ -58,13 +59,13 @@ Public Class ClsG65
     Private Sub doQ(ByVal i As Short)
         If Left(cmdLine(i + 2), 2) = "Q#" Then
             Dim kk As Short
-            kk = CInt(Right(cmdLine(i + 2), 3))
+            kk = CInt(Right(cmdLine(i + 2).Substring(2), 3))
             TDa = kk \ 100 * 100    'Temp人工补偿号100及以上的系列，如#205
-            Qnumber = CInt(Right(cmdLine(i + 2), 3)) - TDa      'Temp
+            Qnumber = CInt(Right(cmdLine(i + 2).Substring(2), 3)) - TDa      'Temp
             Qvalue = hzV(Qnumber)
         ElseIf Left(cmdLine(i + 2), 3) = "Q-#" Then
             ' TDa is not recomputed here; whatever the last P# or Q# parse left is subtracted.
-            Qnumber = CInt(Right(cmdLine(i + 2), 3)) - TDa  'Temp
+            Qnumber = CInt(Right(cmdLine(i + 2).Substring(3), 3)) - TDa  'Temp
             Qvalue = -1 * hzV(Qnumber)
         ElseIf IsNumeric(cmdLine(i + 2).Substring(1)) Then
             Qvalue = cmdLine(i + 2).Substring(1)
@@ -80,12 +81,12 @@ Public Class ClsG65
 
         If Left(cmdLine(i + 3), 2) = "R#" Then
             Dim kk As Short
-            kk = CInt(Right(cmdLine(i + 3), 3))
+            kk = CInt(Right(cmdLine(i + 3).Substring(2), 3))
             TDa = kk \ 100 * 100    'Temp人工补偿号100及以上的系列，如#205
-            Rnumber = CInt(Right(cmdLine(i + 3), 3)) - TDa      'Temp
+            Rnumber = CInt(Right(cmdLine(i + 3).Substring(2), 3)) - TDa      'Temp
             Rvalue = hzV(Rnumber)
         ElseIf Left(cmdLine(i + 3), 3) = "R-#" Then
-            Rnumber = CInt(Right(cmdLine(i + 3), 3)) - TDa  'Temp
+            Rnumber = CInt(Right(cmdLine(i + 3).Substring(3), 3)) - TDa  'Temp
             Rvalue = -1 * hzV(Rnumber)
         ElseIf IsNumeric(cmdLine(i + 3).Substring(1)) Then
             Rvalue = cmdLine(i + 3).Substring(1)

@@ -15,8 +15,10 @@ Public Class ClsG71
 
     Public Overridable Sub main()
 
-        Dim line1() As String = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber), " ")
-        Dim line2() As String = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1), " ")
+        ' Inside a subprogram the cycle's blocks and contour are in the subprogram's listing.
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Dim line1() As String = Split(prg.prgLns(prg.runNumber), " ")
+        Dim line2() As String = Split(prg.prgLns(prg.runNumber + 1), " ")
         D0 = moveType.Dnow 'Temp
         L0 = moveType.Lnow
         Dim i As Short
@@ -54,7 +56,7 @@ Public Class ClsG71
         ' One entry per block from P to Q inclusive.
         ReDim G71Data_1(endN - startN)    '路径数组
 
-        Dim oldLine() As String = frmMain.frmPrg1.prgLns
+        Dim oldLine() As String = prg.prgLns
         Dim oldG7X As String = Line_GSK980New.G7X
         ' G7X is cleared while the contour blocks are parsed and restored afterwards, so the cycle
         ' state survives the parse.
@@ -134,8 +136,10 @@ Public Class ClsG71
         moveType.Lnext = L0
         moveType.main() 'Temp
         Dim tmp As Object = frmMain.frmPrg1.runNumber   'Temp
-        ' Resuming at endN keeps the contour blocks from being run again as ordinary moves.
-        frmMain.frmPrg1.runNumber = endN
+        ' Resuming at endN keeps the contour blocks from being run again as ordinary moves, in the
+        ' subprogram when the cycle is in one.
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        prg.runNumber = endN
         outG71 = True           'Temp
     End Sub
     ''' <summary>
@@ -186,9 +190,10 @@ Public Class ClsG71
         Next i
     End Function
     Overridable Function calZ(y As Single) As Single
-        ' A diameter beyond the last contour point ends the pass at that point's Z.
+        ' A diameter beyond the last contour point ends the pass at that point's Z; the caller adds
+        ' W2, as for any other Z found here.
         If (y < G71Data_1(UBound(G71Data_1)).Dn And Inside = True) Or (y > G71Data_1(UBound(G71Data_1)).Dn And Inside = False) Then
-            calZ = G71Data_1(UBound(G71Data_1)).Ln + W2
+            calZ = G71Data_1(UBound(G71Data_1)).Ln
             Exit Function
         End If
 

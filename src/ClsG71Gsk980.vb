@@ -168,6 +168,8 @@ Public Class ClsG71_Sms
       D0 = moveType.Dnow
       L0 = moveType.Lnow
       getData()
+      ' With the contour file unread there is nothing to cut.
+      If G71Data_1 Is Nothing Then Exit Sub
       ' R108 is the infeed and R110 the retraction. R106 serves as both the X and the Z allowance.
       U1 = hzV(108)
       R1 = hzV(110)
@@ -288,7 +290,7 @@ Public Class ClsG71_Sms
       Dim oldFileName As String
 
       ' Reads the .SPF named by line_SmsNew.cName from the main program's folder, one contour
-      ' entry per line. Any error is shown in a message box and leaves whatever was filled so far.
+      ' entry per line. Any error is shown in a message box and leaves no contour.
       Try
 
          '*** IMPORTANT *** run current prg read just current G codes
@@ -341,6 +343,7 @@ Public Class ClsG71_Sms
       Catch ex As Exception
          Dim s As String = ex.Message.ToString
          MsgBox(s)
+         G71Data_1 = Nothing
       End Try
    End Sub
 

@@ -140,7 +140,8 @@ Public Class ClsG71_2010
         ' finish diameter) or (inside and at or below it). Example: D0 = 50, U1 = 2 (now -2), U2 =
         ' 0.5, first Dn = 40 gives passes at 46 and 42, then this extra one at 40.5.
         If d - U1 * 2 + U2 > G71Data_1(0).Dn + U2 And Inside = False Or d - U1 * 2 + U2 <= G71Data_1(0).Dn + U2 And Inside = True Then
-            d = G71Data_1(0).Dn + U2
+            ' As in the loop, d is the contour diameter and the pass runs at d + U2.
+            d = G71Data_1(0).Dn
             moveType.mvType = "00"
             moveType.Dnext = G71Data_1(0).Dn + U2
             moveType.Lnext = L0
@@ -235,7 +236,7 @@ Public Class ClsG71_2010
     ' 返回表面精加工轨迹上的X坐标（就是第三个命令字中出现的X 第三个程序段的内容）
     Public Function calD(ByVal L As Single) As Single
         If L > G71Data_1(UBound(G71Data_1)).Ln Then
-            calD = G71Data_1(UBound(G71Data_1)).Dn + W2
+            calD = G71Data_1(UBound(G71Data_1)).Dn
             Exit Function
         End If
         ' When no branch applies, the result stays 0.
@@ -291,17 +292,17 @@ Public Class ClsG71_2010
     ''' <summary>
     ''' Inverse of calD: the length on the contour at diameter y. Tests start at index 1 because the
     ''' segment ending at point i is solved with point i - 1. Flat segments are skipped because any
-    ''' length fits them.
+    ''' length fits them. A diameter beyond the contour gives its last length; callers add W2.
     ''' </summary>
     Public Function calZ(ByVal y As Single) As Single
         If G71Au = True Then
             If y > dMax Then
-                calZ = G71Data_1(UBound(G71Data_1)).Ln + W2
+                calZ = G71Data_1(UBound(G71Data_1)).Ln
                 Exit Function
             End If
         Else
             If (y < G71Data_1(UBound(G71Data_1)).Dn And Inside = True) Or (y > G71Data_1(UBound(G71Data_1)).Dn And Inside = False) Then
-                calZ = G71Data_1(UBound(G71Data_1)).Ln + W2
+                calZ = G71Data_1(UBound(G71Data_1)).Ln
                 Exit Function
             End If
         End If
@@ -536,13 +537,12 @@ Public Class ClsG71_2010
             End If
             Num += 1
         Next
-        ' dMax ends as the diameter of the last point larger than the one before it, or point 0 if
-        ' none is. Dn 20, 30, 25, 28, 26 gives 28. calZ and calZ_Au send any diameter above it to
-        ' the contour end.
+        ' dMax ends as the largest diameter of the contour: Dn 20, 30, 25, 28, 26 gives 30. calZ
+        ' and calZ_Au send any diameter above it to the contour end.
         For i As Int16 = 0 To UBound(G71Data_Au)
             If i = 0 Then
                 dMax = G71Data_Au(i).Dn
-            ElseIf G71Data_Au(i).Dn > G71Data_Au(i - 1).Dn Then
+            ElseIf G71Data_Au(i).Dn > dMax Then
                 dMax = G71Data_Au(i).Dn
             End If
         Next
@@ -603,7 +603,7 @@ Public Class ClsG71_2010
                     If markAu(j) = 1 Then
                         D_min = G71Data_1(j).Dn
                     End If
-                    If D_min > minD Then
+                    If markAu(j) = 1 And D_min > minD Then
                         minD = D_min
                         j2 = j
                     End If
@@ -801,6 +801,7 @@ Public Class ClsG71_2010
                     Exit Sub
                 End If
             Next
+            lastreachYR = reachYR
         End If
     End Sub
 

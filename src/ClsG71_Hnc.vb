@@ -234,7 +234,8 @@ Public Class ClsG71_Hnc
         ' is the last pass's X. With D0=50, U1=-2, U2=0.5 and a first contour X of 30, passes run
         ' at X 46, 42, 38, 34; 34 > 30.5, so one more pass is cut at 30.5.
         If D1 - U1 * 2 + U2 > G71Data_1(0).Dn + U2 And Inside = False Or D1 - U1 * 2 + U2 <= G71Data_1(0).Dn + U2 And Inside = True Then
-            D0_1 = G71Data_1(0).Dn + U2  '进刀到首程序段起点X,即D0-U1*2 小于起点
+            ' As D1 in the loop, D0_1 is the contour X; the pass itself runs at D0_1 + U2.
+            D0_1 = G71Data_1(0).Dn  '进刀到首程序段起点X,即D0-U1*2 小于起点
             '对刀、粗车1--进刀
             moveType.mvType = "00" '「指令」模式
             moveType.Dnext = G71Data_1(0).Dn + U2  '下一粗车进刀点右进刀
@@ -433,6 +434,7 @@ Public Class ClsG71_Hnc
                 moveType.main()
                 If reset Then Exit Sub
             Next
+            lastreachYR = reachYR
         End If
 
 
@@ -589,7 +591,7 @@ Public Class ClsG71_Hnc
                     If markAu(j) = 1 Then
                         dEnd = G71Data_1(j).Dn
                     End If
-                    If dEnd > minD Then
+                    If markAu(j) = 1 And dEnd > minD Then
                         minD = dEnd
                         minDNum = j
                     End If
@@ -682,20 +684,21 @@ Public Class ClsG71_Hnc
 #End Region
 
     ''' <summary>
-    ''' Returns the Z where the contour meets X = y. If no segment qualifies, it returns 0.
+    ''' Returns the Z where the contour meets X = y. If no segment qualifies, it returns 0. A
+    ''' diameter beyond the contour gives its last Z; callers add W2.
     ''' </summary>
     Public Overrides Function calZ(ByVal y As Single) As Single
         Dim j As Short
         Dim z As Single
         If G71Au Then '凹槽
             If y > dMax Then
-                z = G71Data_1(UBound(G71Data_1)).Ln + W2
+                z = G71Data_1(UBound(G71Data_1)).Ln
 
                 Return z
             End If
         Else
             If y < G71Data_1(UBound(G71Data_1)).Dn And Inside = True Or y > G71Data_1(UBound(G71Data_1)).Dn And Inside = False Then '粗精车交点y不在G71Data_1(UBound(G71Data_1)).Dn内
-                z = G71Data_1(UBound(G71Data_1)).Ln + W2
+                z = G71Data_1(UBound(G71Data_1)).Ln
                 Return z
             End If
         End If

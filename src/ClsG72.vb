@@ -64,9 +64,10 @@ Public Class ClsG72
         moveType.Lnext = L0
         moveType.main()
 
-        Stemp = frmMain.frmPrg1.runNumber
-        ' Resuming at endN continues the program after the cycle's end block.
-        frmMain.frmPrg1.runNumber = endN
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Stemp = prg.runNumber
+        ' Resuming at endN continues the program (or the subprogram) after the cycle's end block.
+        prg.runNumber = endN
         outG72 = True
 
     End Sub
@@ -75,7 +76,7 @@ Public Class ClsG72
         Dim index As Short, tmp, D, R, calCircleValue(3) As Single
 
         If L > G71Data_1(UBound(G71Data_1)).Ln Then
-            calD = G71Data_1(UBound(G71Data_1)).Dn + W2
+            calD = G71Data_1(UBound(G71Data_1)).Dn
             Exit Function
         End If
 

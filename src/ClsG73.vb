@@ -21,6 +21,7 @@ Public Class ClsG73
         moveType.mvType = 0
         moveType.Dnext = D0 + 2 * U1
         moveType.Lnext = L0 + W1
+        moveType.main()
         ' The total U1 and W1 are split evenly over R1 passes.
         X1 = U1 / R1
         W3 = W1 / R1
@@ -52,9 +53,10 @@ Public Class ClsG73
         moveType.Lnext = L0
         moveType.main()
 
-        Stemp = frmMain.frmPrg1.runNumber
-        ' Resume after the cycle's end block.
-        frmMain.frmPrg1.runNumber = endN
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Stemp = prg.runNumber
+        ' Resume after the cycle's end block, in the subprogram when the cycle is in one.
+        prg.runNumber = endN
         outG71 = True
 
     End Sub

@@ -43,8 +43,11 @@ Public Class ClsG71_980TDb
 
         clsG71_2010_1 = New ClsG71_2010
 
-        Dim Chr0() As String = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber), " ")
-        Dim Chr1() As String = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1), " ")
+        ' Inside a subprogram the cycle's blocks, the contour and the run pointer are the
+        ' subprogram's, as findN's are.
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Dim Chr0() As String = Split(prg.prgLns(prg.runNumber), " ")
+        Dim Chr1() As String = Split(prg.prgLns(prg.runNumber + 1), " ")
 
         D0 = moveType.Dnow
         L0 = moveType.Lnow
@@ -83,7 +86,7 @@ Public Class ClsG71_980TDb
 
         ReDim G71Data_1(endN - startN)
 
-        Dim tmpPrg() As String = frmMain.frmPrg1.prgLns
+        Dim tmpPrg() As String = prg.prgLns
         Dim tmpLine() As String = Split(tmpPrg(startN), " ")
         For tt As Short = 0 To UBound(tmpLine)
             If Left(tmpLine(tt), 1) = "Z" Or Left(tmpLine(tt), 1) = "W" Then clsG71_2010_1.G71Au = True
@@ -101,10 +104,10 @@ Public Class ClsG71_980TDb
 
         RunG71_2010()
 
-        Dim i_N_Old As Object = frmMain.frmPrg1.runNumber
+        Dim i_N_Old As Object = prg.runNumber
 
         ' Moves the program pointer to the Q line, past the contour already used.
-        frmMain.frmPrg1.runNumber = endN
+        prg.runNumber = endN
         outG71 = True
 
         If reset Or Esp Then Line_GSK980New.G7X = 0
@@ -140,6 +143,7 @@ Public Class ClsG71_980TDb
     Public Overridable Sub RunG71_2010()
         clsG71_2010_1.U1 = U1
         clsG71_2010_1.U2 = U2
+        clsG71_2010_1.W2 = W2
         clsG71_2010_1.R1 = R1
         clsG71_2010_1.D0 = D0
         clsG71_2010_1.L0 = L0

@@ -48,8 +48,9 @@ Public Class Line_Gsk928
             End Select
 
             ' For G33/G92, P gives the lead directly and E gives threads per inch (E8 gives
-            ' 3.175). Whichever comes later on the line wins.
-            If mG_1 = "33" Or mG_1 = "92" Then
+            ' 3.175). Whichever comes later on the line wins. An empty word from a doubled space
+            ' holds neither.
+            If (mG_1 = "33" Or mG_1 = "92") And LineAr(i) <> "" Then
                 If LineAr(i)(0) = "P" Then
                     Fm = CSng(LineAr(i).Substring(1))
                 End If
@@ -72,18 +73,20 @@ Public Class Line_Gsk928
 
         If (Dnow <> Dnext Or Lnow <> Lnext) Then  'Maybe has G01 coding in P line
 
-            ' The arc direction is swapped in place in mG_1 before the move.
+            ' The arc direction is swapped for the move only, so the modal mG_1 keeps the code as
+            ' written for the next line.
+            Dim arcG As String = mG_1
             If mG_1 = "02" Then
-                mG_1 = "03"
+                arcG = "03"
             ElseIf mG_1 = "03" Then
-                mG_1 = "02"
+                arcG = "02"
             End If
             If Dnow <> Dnext Or Lnow <> Lnext Then
                 ' Plain moves and single cycles run only when no G7X cycle is pending.
                 If G7X <= 0 Then
                     Select Case mG_1
                         Case "00", "01", "02", "03"
-                            mvType = CShort(mG_1)
+                            mvType = CShort(arcG)
 
                             ' Unlike the Fanuc path, R is used only when it is positive.
                             If mR > 0 Then
@@ -254,9 +257,12 @@ Public Class Line_Gsk928
         Dim intLN As Boolean
 
         For j = 0 To UBound(LineAr)
+            If LineAr(j) = "" Then Continue For
             Select Case LineAr(j)(0)
                 Case "P"C
 
+                    ' A new call counts its passes from zero.
+                    doneTm = 0
                     strN = "N" + LineAr(j).Substring(1)
                     If ncType = 2 Then
                         ' With ncType 2, labels are written with % instead of N.

@@ -20,8 +20,8 @@ Public Class Line_Gsk928TEa
             End Select
 
             ' In thread modes P gives the pitch directly and E gives threads per inch, so E8
-            ' becomes 25.4 / 8 = 3.175 mm per turn.
-            If Line_Gsk980.mG_1 = "33" Or Line_Gsk980.mG_1 = "92" Then
+            ' becomes 25.4 / 8 = 3.175 mm per turn. An empty word from a doubled space holds neither.
+            If (Line_Gsk980.mG_1 = "33" Or Line_Gsk980.mG_1 = "92") And LineAr(i) <> "" Then
                 If LineAr(i)(0) = "P" Then
                     moveType.Fm = CSng(LineAr(i).Substring(1))
                 End If
@@ -156,7 +156,7 @@ Public Class Line_Gsk928TEa
                         ' Program end returns at once, and later words on the line are ignored.
                         endPrg = True : Return
                     End If
-                Case "F" : Line_Gsk980.mF = CInt(mstr)
+                Case "F" : Line_Gsk980.mF = CSng(mstr)
                 Case "S" : Line_Gsk980.mS = CInt(mstr)
             End Select
         Next

@@ -135,11 +135,13 @@ Public Class Line_Gsk980
 			Case "03", "3"
 				mG_1 = "03"
 			Case "32", "90", "92", "94", "80", "81", "82"
-				mG_1 = Gcode
+				' For ncType 2 and 3, G94 and G95 set feed per minute and per revolution, the
+				' modes Main reads as 98 and 99.
+				If Gcode = "94" And (ncType = 2 Or ncType = 3) Then mG_98 = "98" Else mG_1 = Gcode
 			Case "98", "99"
 				mG_98 = Gcode
 			Case "94", "95"
-				If ncType = 2 Or ncType = 3 Then mG_98 = Gcode
+				If ncType = 2 Or ncType = 3 Then mG_98 = "99"
 			Case "71", "72", "73", "75", "76"
 				G7X = CInt(Gcode)
 			Case "70"
@@ -230,7 +232,7 @@ Public Class Line_Gsk980
 		'选择插补方式...
 		If Dnow <> Dnext Or Lnow <> Lnext Then
 			' A G7x or G70 block skips normal interpolation unless outG71 or outG72 is set.
-			If ClsG71.outG71 = False And ClsG71.outG72 = False Then
+			If ClsG71.outG71 = False And ClsG71.outG72 = False And ClsG71_980TDb.outG71 = False Then
 				If G7X > 0 Or isG70 Then GoTo It_is_G70
 			End If
 
@@ -330,14 +332,14 @@ It_is_G70:
 		If G7X > 0 Then
 			Select Case G7X
 				Case 71
-					If isG70 = False And ClsG71.outG71 = False Then clsG71_1a.main()
+					If isG70 = False And ClsG71_980TDb.outG71 = False Then clsG71_1a.main()
 				Case 72
 					If isG70 = False And ClsG71.outG72 = False Then clsG72_1.main()
 				Case 73
-					If isG70 = False Then clsG73_1.main()
-					' G7X is cleared for 73, 75 and 76 but kept for 71 and 72, and the G70 branch
-					' below reads it to pick the finishing class.
-					G7X = 0
+					If isG70 = False And ClsG71.outG71 = False Then clsG73_1.main()
+					' G7X is cleared for 75 and 76 but kept for 71, 72 and 73 (cleared on a stop), and
+					' the G70 branch below reads it to pick the finishing class.
+					If reset Or Esp Then G7X = 0
 				Case 75
 					Dim clsG75_1 As New ClsG75
 					clsG75_1.main()

@@ -54,8 +54,9 @@ Public Class MacroHz
                         Exit Sub
                     Case "WHILE"
                         ' Record the WHILE line before evaluating it, so DoEndW can jump back and
-                        ' re-test the condition.
-                        firstP_W = frmMain.frmPrg1.runNumber
+                        ' re-test the condition. In a subprogram it is the subprogram's line, the
+                        ' pointer DoEndW sets.
+                        If Line_GSK980New.M98 Then firstP_W = frmMain.frmPrg_sub.runNumber Else firstP_W = frmMain.frmPrg1.runNumber
                         DoWhile()
                         isMcr = True
                         Exit Sub
@@ -208,7 +209,7 @@ Public Class MacroHz
     ''' Searches from the current line, inclusive, of the subprogram or main program to the end. A
     ''' word matches if equal to NMark or if its first three characters equal it, so "END" also
     ''' matches "END1" or "ENDW". Longer marks such as "ELSE" need an exact match. Returns 0 when
-    ''' absent. A line starting with N must have a second word.
+    ''' absent. A line that is only an N word is passed over.
     ''' </summary>
     Public Shared Function findWord(ByVal NMark As String) As Short
         Dim myLines() As String = frmMain.frmPrg1.prgLns
@@ -231,7 +232,7 @@ Public Class MacroHz
                 findWord = jj
                 Exit For
             End If
-            If Left(code(0), 1) = "N" Then
+            If Left(code(0), 1) = "N" And UBound(code) > 0 Then
                 If code(1) = NMark Then
                     findWord = jj
                     Exit For
@@ -260,6 +261,8 @@ Public Class MacroHz
     Public Shared Function IfExpr(ByVal strExpr As String) As Boolean
         Dim i, j, k As Short
         i = 0
+        ' A logic word from an earlier condition does not carry over.
+        lqMark = ""
         strExpr = Trim(strExpr)
         If strExpr(0) = "[" Then
             strExpr = strExpr.Substring(1)
@@ -277,15 +280,15 @@ Public Class MacroHz
                     compMark = cmd
                     ReDim compare(i - j - 1)
                     For k = j To i - 1
-                        compare(k) = cmds(k)
+                        compare(k - j) = cmds(k)
                     Next
                     compA = calFml()
                     j = i + 1
                     ' The loop variable i is moved to the end of the right operand, so the outer
-                    ' loop resumes after it.
+                    ' loop resumes at the AND or OR after it.
                     For k = i To UBound(cmds)
                         If cmds(k) = "AND" Or cmds(k) = "OR" Then
-                            i = k
+                            i = k - 1
                             Exit For
                         End If
                         i = k
@@ -301,15 +304,19 @@ Public Class MacroHz
                     If lqMark = "" Then
                         lqA = doComp(compA, compB, compMark)
                     Else
-                        lqB = doLq(compA <> 0, compB <> 0, compMark)
+                        ' The second comparison is joined to the first by the logic word.
+                        lqB = doLq(lqA, doComp(compA, compB, compMark), lqMark)
                     End If
                 Case "AND", "OR" 'logic compare
                     lqMark = cmd
+                    ' The next comparison's left operand starts after the logic word.
+                    j = i + 1
             End Select
         Next
         If lqMark = "" Then
             Return lqA
         End If
+        Return lqB
     End Function
 
     ''' <summary>

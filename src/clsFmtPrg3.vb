@@ -23,7 +23,7 @@ Public Class ClsFmtPrg3
         Dim HovCRLF() As String, backfStrCleaned() As String
         Dim backStr As String
         Dim tmpBS As String = ""
-        Dim i As Short, j, nownum, CLPlace As Short
+        Dim i As Integer, j, nownum, CLPlace As Short
         Dim bssingleqt As Boolean
         '处理空格，重新拼接,把连续的空白变成一个空白
         For i = 0 To fstr.Length - 1
@@ -113,9 +113,9 @@ nextstr:
         Dim i, col, j As Short
         For i = 0 To UBound(pgmAryLines)
             ' With no ":" col is 0 and Replace changes nothing; otherwise a space is added after
-            ' every ":", e.g. "A1:L1" becomes "A1: L1".
+            ' every ":", e.g. "A1:L1" becomes "A1: L1", but not after a label that ends the line.
             col = InStr(pgmAryLines(i), ":")
-            If Mid(pgmAryLines(i), col + 1, 1) <> " " Then
+            If col < Len(pgmAryLines(i)) And Mid(pgmAryLines(i), col + 1, 1) <> " " Then
                 pgmAryLines(i) = Replace(pgmAryLines(i), ":", ": ")
             End If
             For j = 0 To UBound(keywordAry)
@@ -125,9 +125,11 @@ nextstr:
                 ElseIf UBound(pgmAryWords) = 1 And Left(pgmAryWords(0), 1) = "N" Then
                     Exit For
                 Else
-                    ' InStr finds the keyword anywhere, including inside a longer word, and
-                    ' Replace then changes every occurrence.
+                    ' InStr finds the keyword anywhere, and Replace then changes every
+                    ' occurrence. A keyword found right after a letter or "_" is part of a name,
+                    ' such as the label MIF1, and is left alone.
                     col = InStr(pgmAryLines(i), keywordAry(j))
+                    If col > 1 AndAlso Mid(pgmAryLines(i), col - 1, 1) Like "[A-Z_]" Then col = 0
                     If col > 0 Then
                         If col > 1 Then '如果IF不在开头
                             If Mid(pgmAryLines(i), col - 1, 1) <> " " Then

@@ -85,8 +85,8 @@ Public Class frmMain
             clr = Color.FromArgb(255, 192, 255, 255)
             brh1 = New SolidBrush(clr)
             ' The finished part is painted over the blank from its right end. It starts at bLn -
-            ' bLn_in and has diameter bDn_in.
-            gr.FillRectangle(brh1, (bLn - bLn_in) * per, offDi * per, bLn * per - 1, Di * per)
+            ' bLn_in and has diameter bDn_in and length bLn_in.
+            gr.FillRectangle(brh1, (bLn - bLn_in) * per, offDi * per, bLn_in * per - 1, Di * per)
             PictureBox1.Image = bm
 
         End If

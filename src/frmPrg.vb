@@ -34,9 +34,10 @@ Public Class frmPrg
         'Add any initialization after the InitializeComponent() call.
         prgFileName = fname
         ' ReadAllText without an encoding detects a byte-order mark and otherwise reads UTF-8.
-        ' Only prgLines is filled here; the text box stays empty.
+        ' The text box gets the same text, so 保存 writes the program back as it was read.
         Dim prgTxt As String = My.Computer.FileSystem.ReadAllText(prgFileName)
         prgLines = prgTxt
+        TextBox1.Text = prgTxt
     End Sub
 
     '保存文件并格式化（设置处理用辅助窗口）
@@ -756,7 +757,8 @@ DeleteErr:
                             str2(j) = Replace(str2(j), strChk(i), " " & strChk(i))
                         End If
                     End If
-                    If Mid(str2(j), ipos + Len(strChk(i)) + 1, 1) <> " " Then
+                    ' The keyword is found again, as a space may have been put before it.
+                    If Mid(str2(j), InStr(str2(j), strChk(i)) + Len(strChk(i)), 1) <> " " Then
                         str2(j) = Replace(str2(j), strChk(i), strChk(i) & " ")
                     End If
                 End If

@@ -68,6 +68,8 @@ Public Class frmUG
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim i As Int16
         txtLines = TextBox1.Lines
+        ' Each conversion starts a new program.
+        txtG = ""
         If CheckBox1.Checked = True Then
             txtG = Trim(TextBox2.Text) & " " & Trim(TextBox3.Text) & vbCrLf
         End If

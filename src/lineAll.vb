@@ -108,8 +108,16 @@ Public Class lineAll
                             Exit Sub
                         End If
                     Case "S"c
-                        ' CInt into a Short, so a speed above 32767 overflows.
-                        mS = CInt(sTmp)
+                        ' CInt into a Short, so a speed above 32767 overflows. A variable or
+                        ' bracketed expression is worked out first.
+                        If IsNumeric(sTmp) Then
+                            mS = CInt(sTmp)
+                        Else
+                            Dim cal As New myCal_2010
+                            cal.strFamular = sTmp
+                            cal.calMain()
+                            mS = CInt(cal.result)
+                        End If
                     Case "F"c
                         If IsNumeric(sTmp) Then mF = CSng(sTmp)
                         ' Threading feeds (G32/G92/G82/G33), G65 and M98 lines leave Fm0
@@ -236,13 +244,14 @@ Public Class lineAll
     End Sub
 
     ''' <summary>
-    ''' Chamfer of size cf. The next program line gives the following end point, which selects one
-    ''' of six corner directions. cf is doubled on Dnext because X is a diameter: cf 1 moves 2 in X
-    ''' and 1 in Z. No matching case means no move.
+    ''' Chamfer of size cf. The next program line (of the subprogram, inside one) gives the following
+    ''' end point, which selects one of six corner directions. cf is doubled on Dnext because X is a
+    ''' diameter: cf 1 moves 2 in X and 1 in Z. No matching case means no move.
     ''' </summary>
     Public Sub G01_c(ByVal cf As Single)  '2011-3-30 Added
         Dim d As Single, l As Single
-        Dim ln As String = frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1)
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Dim ln As String = prg.prgLns(prg.runNumber + 1)
         Dim lc As New lineCode(ln)
         d = lc.D : l = lc.L
         If mD > Dnow Then
@@ -266,7 +275,8 @@ Public Class lineAll
     ''' </summary>
     Public Sub G01_r(ByVal cf As Single)
         Dim d As Single, l As Single
-        Dim ln As String = frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1)
+        Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        Dim ln As String = prg.prgLns(prg.runNumber + 1)
         Dim lc As New lineCode(ln)
         d = lc.D : l = lc.L
         If mD > Dnow Then

@@ -34,10 +34,11 @@ Public Class lineCode
                 Case "G"c, "M"c
                     GM = sTmp
                 Case "X"c
-                    D = CSng(sTmp)
+                    ' In the U/W mode X and Z are added to the point before, like U and W.
+                    If Not (ncType = 3 And line_Siemens.UW) Then D = CSng(sTmp)
                     If ncType = 3 And line_Siemens.UW Then D += CSng(sTmp) 'For 西门子系统增加U、W编程
                 Case "Z"c
-                    L = CSng(sTmp)
+                    If Not (ncType = 3 And line_Siemens.UW) Then L = CSng(sTmp)
                     If ncType = 3 And line_Siemens.UW Then L += CSng(sTmp) 'For西门子系统增加U、W编程
                 Case "U"c
                     ' U and W add to whatever X or Z already set on this line.

@@ -217,9 +217,9 @@ skipG00G01:
 
 
     ''' <summary>
-    ''' Chamfer of size cf between this G01 and the next line. The next program line is read to
-    ''' learn which way the path turns. D is a diameter, so it shifts by 2*cf while L shifts by cf.
-    ''' If no case matches, nothing moves.
+    ''' Chamfer of size cf between this G01 and the next line. The next program line (of the
+    ''' subprogram, inside one) is read to learn which way the path turns. D is a diameter, so it
+    ''' shifts by 2*cf while L shifts by cf. If no case matches, nothing moves.
     ''' </summary>
     Public Sub G01_c(ByVal cf As Single)
         Dim tmpD As Single
@@ -227,7 +227,8 @@ skipG00G01:
         Dim tmpDAr As String
         Dim tmpLineCode As lineCode
 
-        tmpDAr = frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1)
+        Dim prg As frmPrg = If(Line_Gsk980.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        tmpDAr = prg.prgLns(prg.runNumber + 1)
         tmpLineCode = New lineCode(tmpDAr)
         tmpD = tmpLineCode.D
         tmpL = tmpLineCode.L
@@ -312,7 +313,8 @@ skipG00G01:
         Dim tmpDAr As String
         Dim tmpLineCode As lineCode
 
-        tmpDAr = frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1)
+        Dim prg As frmPrg = If(Line_Gsk980.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+        tmpDAr = prg.prgLns(prg.runNumber + 1)
         tmpLineCode = New lineCode(tmpDAr)
         tmpD = tmpLineCode.D
         tmpL = tmpLineCode.L

@@ -161,7 +161,9 @@ Public Class line_Siemens
                     If Microsoft.VisualBasic.Left(lnStr(1), 1) = "L" And IsNumeric(lnStr(1).Substring(1)) Then
                         isSub = True
                     End If
-                    If IsNumeric(lnStr(1)(1)) = False And lnStr(1) <> "GOTOB" And lnStr(1) <> "GOTOF" And lnStr(1) <> "RET" Then
+                    ' A sign or "=" after the letter marks an address word (X-5, X=R1), and a
+                    ' closing ":" a label, not a subprogram name.
+                    If IsNumeric(lnStr(1)(1)) = False And lnStr(1)(1) <> "-" And InStr(lnStr(1), "=") = 0 And Right(lnStr(1), 1) <> ":" And lnStr(1) <> "GOTOB" And lnStr(1) <> "GOTOF" And lnStr(1) <> "RET" Then
                         isSub = True
                     End If
                 Case 2
@@ -170,7 +172,7 @@ Public Class line_Siemens
                             isSub = True
                         End If
                     End If
-                    If IsNumeric(lnStr(1)(1)) = False And lnStr(0) <> "GOTOB" And lnStr(0) <> "GOTOF" And lnStr(0) <> "RET" Then
+                    If IsNumeric(lnStr(1)(1)) = False And lnStr(1) <> "GOTOB" And lnStr(1) <> "GOTOF" And lnStr(1) <> "RET" Then
                         If Microsoft.VisualBasic.Left(lnStr(2), 1) = "P" Then
                             isSub = True
                         End If
@@ -186,8 +188,9 @@ Public Class line_Siemens
                         isSub = True
                     End If
                     ' A second character of "-" or a digit marks an address word such as X-5 or
-                    ' X5, not a subprogram name.
+                    ' X5, an "=" one such as X=R1, and a closing ":" a label, not a subprogram name.
                     If IsNumeric((lnStr(0)(1))) = False AndAlso lnStr(0)(1) <> "-" _
+                            AndAlso InStr(lnStr(0), "=") = 0 AndAlso Right(lnStr(0), 1) <> ":" _
                             AndAlso lnStr(0) <> "GOTOB" AndAlso lnStr(0) <> "GOTOF" _
                             AndAlso lnStr(0) <> "RET" Then
                         isSub = True
@@ -279,6 +282,9 @@ Public Class line_Siemens
 
         For I = 0 To UBound(LineAr)
             Dim tmpG As String = LineAr(I)
+            ' An empty word from a doubled space holds nothing; a comment after ";" holds no words.
+            If tmpG = "" Then Continue For
+            If Microsoft.VisualBasic.Left(tmpG, 1) = ";" Then Exit For
 
             Select Case LineAr(I)(0)
                 Case "K"

@@ -382,7 +382,8 @@ Public Class line_SmsNew
                     If Left(lnStr(1), 1) = "L" And IsNumeric(lnStr(1).Substring(1)) Then
                         isSub = True : subName = lnStr(1) : tm = 1
                     End If
-                    If Not IsNumeric(lnStr(1)(1)) AndAlso lnStr(1)(1) <> "-" AndAlso lnStr(1) <> "GOTOB" AndAlso lnStr(1) <> "GOTOF" AndAlso lnStr(1) <> "RET" Then '宏程序里不需要加L,例如N20M98 200；
+                    ' An "=" marks an address word such as X=R1, and a closing ":" a label.
+                    If Not IsNumeric(lnStr(1)(1)) AndAlso lnStr(1)(1) <> "-" AndAlso InStr(lnStr(1), "=") = 0 AndAlso Right(lnStr(1), 1) <> ":" AndAlso lnStr(1) <> "GOTOB" AndAlso lnStr(1) <> "GOTOF" AndAlso lnStr(1) <> "RET" Then '宏程序里不需要加L,例如N20M98 200；
                         isSub = True : subName = lnStr(1) : tm = 1
                     End If
                 Case 2
@@ -410,7 +411,7 @@ Public Class line_SmsNew
                     If Left(lnStr(0), 1) = "L" And IsNumeric(lnStr(0).Substring(1)) Then
                         isSub = True : subName = lnStr(0) : tm = 1
                     End If
-                    If Not IsNumeric(lnStr(0)(1)) AndAlso lnStr(0)(1) <> "-" AndAlso lnStr(0) <> "GOTOB" AndAlso lnStr(0) <> "GOTOF" AndAlso lnStr(0) <> "RET" Then
+                    If Not IsNumeric(lnStr(0)(1)) AndAlso lnStr(0)(1) <> "-" AndAlso InStr(lnStr(0), "=") = 0 AndAlso Right(lnStr(0), 1) <> ":" AndAlso lnStr(0) <> "GOTOB" AndAlso lnStr(0) <> "GOTOF" AndAlso lnStr(0) <> "RET" Then
                         isSub = True : subName = lnStr(0) : tm = 1
                     End If
                 Case 1
@@ -438,9 +439,10 @@ Public Class line_SmsNew
     ''' of adding to it. A G158 with no Z sets the shift to 0 and cancels it.
     ''' </summary>
     Protected Sub doG158()
-        Dim tmp As Double = moveW
-        frmMain.offL = frmMain.offL_0 + tmp
-        ' The shown and internal positions drop by the shift so the tool stays physically still.
+        ' tmp is the change from the shift in force to the new one.
+        Dim tmp As Double = frmMain.offL_0 + moveW - frmMain.offL
+        frmMain.offL = frmMain.offL_0 + moveW
+        ' The shown and internal positions drop by that change so the tool stays physically still.
         ' For example, offL_0 5 and Z10 give offL 15, and Lnow 50 becomes 40.
         frmMain.txtLnow.Text = (CDbl(frmMain.txtLnow.Text) - tmp)
         moveType.Lnow -= tmp

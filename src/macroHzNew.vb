@@ -214,7 +214,7 @@ Public Class macroHzNew
                 findWord = jj
                 Exit For
             End If
-            If Left(code(0), 1) = "N" Then
+            If Left(code(0), 1) = "N" And UBound(code) > 0 Then
                 If code(1) = NMark Then
                     findWord = jj
                     Exit For

@@ -28,17 +28,17 @@ Public Class moveType
         Select Case Fm0
             Case Is <= 50
                 sp = 0.25
-            Case 51 To 80
+            Case Is <= 80
                 sp = 0.5
-            Case 81 To 110
+            Case Is <= 110
                 sp = 0.75
-            Case 111 To 150
+            Case Is <= 150
                 sp = 1
-            Case 151 To 200
+            Case Is <= 200
                 sp = 1.25
-            Case 201 To 300
+            Case Is <= 300
                 sp = 1.5
-            Case 301 To 400
+            Case Is <= 400
                 sp = 2
             Case Is > 400
                 sp = 2.25
@@ -118,8 +118,8 @@ Public Class moveType
         Dim d0, d1, o, eefrm As Single
         Dim k0, k1
 
-        ' A D change under 0.05 counts as a pure L move.
-        If Abs(Dnext - Dnow) < 0.05 Then
+        ' A D change under 0.05 counts as a pure L move, when L changes at all.
+        If Abs(Dnext - Dnow) < 0.05 And Lnext <> Lnow Then
 
             s = Sign(Lnext - Lnow) * fV * sp1
 

@@ -30,19 +30,20 @@ Class myCal_2010
                 ivl1 = Right(strFml(i), strFml(i).Length - 1)
                 strFml(i) = hzV(ivl1)
             End If
+            ' A negated variable becomes the negated value, so a negative value gives a plain
+            ' number and not "--".
             If Left(strFml(i), 2) = "-" & vMark Then
                 ivl1 = Right(strFml(i), strFml(i).Length - 2)
-                strFml(i) = "-" & hzV(ivl1)
+                strFml(i) = -hzV(ivl1)
             End If
             If Left(strFml(i), 3) = "- " & vMark Then
                 ivl1 = Right(strFml(i), strFml(i).Length - 3)
-                strFml(i) = "-" & hzV(ivl1)
+                strFml(i) = -hzV(ivl1)
             End If
         Next
         For Each s1 In strFml
-            ' Only square brackets send the formula through calN0, which then reduces round
-            ' brackets as well.
-            If s1 = "[" Or s1 = "]" Then
+            ' Square or round brackets send the formula through calN0, which reduces both.
+            If s1 = "[" Or s1 = "]" Or s1 = "(" Or s1 = ")" Then
                 haveGH = True
                 Exit For
             Else
@@ -230,8 +231,8 @@ Class myCal_2010
         Dim i As Short, lf As Short, haveptv As Boolean, lfnum0 As Short
         Dim mk As String, lfNTj As Short, s As String
         lfNTj = UBound(strFmlM1)
-        ' A "-" written before a negative variable value produces "--". This strips it only from
-        ' the first token.
+        ' A "--" left at the start of the first token is stripped; negated variables are already
+        ' plain numbers.
         If Left(strFmlM1(0), 2) = "--" Then strFmlM1(0) = strFmlM1(0).Substring(2)
         For i = 0 To UBound(strFmlM1)
             If strFmlM1(i) = "" Then Continue For
@@ -297,9 +298,10 @@ Class myCal_2010
         For i = 1 To Len(strT)
             If Mid(strT, i, 1) = "+" Or Mid(strT, i, 1) = "-" Or Mid(strT, i, 1) = "*" Or Mid(strT, i, 1) = "/" Then
                 If i > 1 Then
-                    ' A "-" at the start, or after "(", "*" or "/", stays attached as the number's
-                    ' sign, so "2*-3" splits into "2", "*", "-3".
-                    If Mid(strT, i, 1) = "-" And (Mid(strT, i - 1, 1) = "(" Or Mid(strT, i - 1, 1) = "*" Or Mid(strT, i - 1, 1) = "/") Then
+                    ' A "-" at the start, or after anything that cannot end an operand (a bracket,
+                    ' an operator or a function name), stays attached as the number's sign, so
+                    ' "2*-3" splits into "2", "*", "-3" and "[-3" into "[", "-3".
+                    If Mid(strT, i, 1) = "-" And InStr("0123456789.)]", Mid(strT, i - 1, 1)) = 0 Then
                         '算式中开头、前面为"(" 等的“-”不处理。
                         addspn = addspn & Mid(strT, i, 1)
                     Else

@@ -37,13 +37,14 @@ Friend Class myCal
                 strFml(I) = CStr(hzV(N))
             End If
             '-#和- #处理，负数的情况
+            ' The negated value is written, so a negative variable gives a plain number, not "--".
             If StrComp(Left(strFml(I), 2), "-#") = 0 Then
                 N = CInt(Right(strFml(I), (strFml(I).Length - 2)))  '变量序号
-                strFml(I) = "-" & CStr(hzV(N))
+                strFml(I) = CStr(-hzV(N))
             End If
             If StrComp(Left(strFml(I), 3), "- #") = 0 Then
                 N = CInt(Right(strFml(I), (strFml(I).Length - 3)))  '变量序号
-                strFml(I) = "-" & CStr(hzV(N))
+                strFml(I) = CStr(-hzV(N))
             End If
 
             If ncType = 3 Then
@@ -54,11 +55,11 @@ Friend Class myCal
                 '-R和- R处理，负数的情况
                 If StrComp(Left(strFml(I), 2), "-R") = 0 Then
                     N = CInt(Right(strFml(I), (strFml(I).Length - 2)))  '变量序号
-                    strFml(I) = "-" & CStr(hzV(N))
+                    strFml(I) = CStr(-hzV(N))
                 End If
                 If StrComp(Left(strFml(I), 3), "- R") = 0 Then
                     N = CInt(Right(strFml(I), (strFml(I).Length - 3)))  '变量序号
-                    strFml(I) = "-" & CStr(hzV(N))
+                    strFml(I) = CStr(-hzV(N))
                 End If
             End If
 
@@ -351,9 +352,9 @@ Friend Class myCal
             If StrComp(Mid(strOld, I, 1), "+") = 0 Or StrComp(Mid(strOld, I, 1), "-") = 0 _
                Or StrComp(Mid(strOld, I, 1), "*") = 0 Or StrComp(Mid(strOld, I, 1), "/") = 0 Then
                 If I > 1 Then
-                    If StrComp(Mid(strOld, I, 1), "-") = 0 And (StrComp(Mid(strOld, I - 1, 1), "(") = 0 _
-                       Or StrComp(Mid(strOld, I - 1, 1), "[") = 0 _
-                       Or StrComp(Mid(strOld, I - 1, 1), "*") = 0 Or StrComp(Mid(strOld, I - 1, 1), "/") = 0) Then
+                    ' A "-" after anything that cannot end an operand (a bracket, an operator or a
+                    ' function name) is the number's sign and stays attached.
+                    If StrComp(Mid(strOld, I, 1), "-") = 0 And InStr("0123456789.)]", Mid(strOld, I - 1, 1)) = 0 Then
                         strNew = strNew & Mid(strOld, I, 1)
                     Else
                         strNew = strNew & " " & Mid(strOld, I, 1) & " "

@@ -158,7 +158,7 @@ Public Class simperG
                     ' G02 and G03 arc blocks are left out.
                     TextBox1.Text = "M03 S1500 T1 D1" + vbCrLf _
                         + "G0 X30 Z2" + vbCrLf _
-                        + "G1 Z-70 RND=10 F0.15" + vbCrLf _
+                        + "G1 Z-80 RND=10 F0.15" + vbCrLf _
                         + "G1 X60" + vbCrLf _
                         + "G1 Z-120" + vbCrLf _
                         + "G1 X86 RND=8" + vbCrLf _

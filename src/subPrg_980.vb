@@ -54,6 +54,10 @@ Public Class subPrg_980
             Dim temp As String
             temp = ex.Message.ToString
             MsgBox(temp)
+            ' The main program goes on outside the subprogram.
+            frmMain.frmPrg_sub = Nothing
+            Line_GSK980New.M98 = False
+            Line_Gsk980.M98 = False
         End Try
     End Sub
 

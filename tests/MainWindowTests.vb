@@ -151,6 +151,62 @@ Public Class MainWindowTests
     End Sub
 
     <Theory>
+    <InlineData(2, "#1=0|N10 WHILE #1 LE2|#1=#1+1|ENDW", "#1=0|N10 WHILE #1 LE 2|#1=#1+1|ENDW")>
+    <InlineData(4, "#1=0|WHILE [#1LT3] DO1|#1=#1+1|END1", "#1=0|WHILE [#1 LT 3] DO1|#1=#1+1|END1")>
+    <InlineData(8, "r1=0|N10 r1=r1+1|(ROUGH CUT)|if (r1<=3) then P10", "r1=0|N10 r1=r1+1|(ROUGH CUT)|if (r1 <= 3) then P10")>
+    <InlineData(3, "GOTOF MIF1|R4=1|MIF1: R5=2", "GOTOF MIF1|R4=1|MIF1: R5=2")>
+    Public Sub EditorSavesConditionsCommentsAndLabelsAsTheSystemReadsThem(ByVal nc As Integer, ByVal typed As String, ByVal saved As String)
+        UI.Run(Sub()
+                   Prepare(nc)
+                   Dim prg As frmPrg = TypeProgram(typed.Replace("|", vbLf), UI.Main()._Option1_3)
+                   Assert.Equal(saved.Replace("|", vbCrLf), IO.File.ReadAllText(prg.prgFileName))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EditorSavesAProgramOfMoreThan32767Characters()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim text As String = String.Join(vbLf, Enumerable.Repeat("G01 X50 Z-1 F100", 2000)) & vbLf & "M30"
+                   Dim prg As frmPrg = TypeProgram(text, UI.Main()._Option1_3)
+                   Assert.Equal(text.Replace(vbLf, vbCrLf), IO.File.ReadAllText(prg.prgFileName))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SiemensRoundingDemoRoundsTheShoulderWhereTheOtherSystemsDo()
+        UI.Run(Sub()
+                   Prepare(3)
+                   Dim f As frmMain = UI.Main()
+                   Dim blank As Form2 = Forms.Form2
+                   ' A finished part of X20 leaves the blank black where the contour runs, and
+                   ' 正常速度 draws the cuts in the picture.
+                   f.m11.PerformClick()
+                   blank.TextBox3.Text = "20"
+                   blank.Button1.PerformClick()
+                   f.Command1.PerformClick()
+                   Forms.frmLathe.RadioButton1.Checked = True
+                   Try
+                       f.gnrl.PerformClick()
+                       Dim demos As simperG = Forms.simperG
+                       demos.ListBox1.SelectedItem = "G02/G03倒园演示"
+                       demos.Button1.PerformClick()
+                       SelectMode(f._Option1_3)
+                       f.Command4.PerformClick()
+                       demos.Close()
+                       Assert.Contains("程序运行结束！", f.TextBox2.Text)
+                       ' The R10 corner joins X30 to the shoulder at Z-80, so X40 at Z-75 is cut.
+                       Assert.NotEqual(Color.Black.ToArgb(), frmMain.bm.GetPixel(CInt((frmMain.offL - 75) * frmMain.per), CInt((frmMain.offHD - 20) * frmMain.per)).ToArgb())
+                   Finally
+                       Forms.frmLathe.RadioButton3.Checked = True
+                       f.m11.PerformClick()
+                       blank.TextBox3.Text = "80"
+                       blank.Button1.PerformClick()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Theory>
     <InlineData("G01演示")>
     <InlineData("G01园锥演示")>
     <InlineData("G01倒角演示")>

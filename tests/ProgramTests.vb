@@ -13,13 +13,22 @@ Public Class ProgramTests
         UI.Run(Sub()
                    MdlVar.hzV(1) = 0 : MdlVar.hzV(2) = 0
                    myCal_2010.vMark = Nothing
+                   ' G65 operands of one or two digits, negated or not, and formulas with a
+                   ' negated negative variable and a sign after "[".
                    RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
                               "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
-                              "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
-                              "O0001", "G00 X95 Z10" & vbLf & "#2=7" & vbLf & "M99")
+                              "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "#6=3" & vbLf & "G65 H01 P#7 Q-#6" & vbLf &
+                              "G65 H03 P#8 Q#6 R-#6" & vbLf & "#10=-2" & vbLf & "#11=3*-#10" & vbLf & "#13=[-3+1]*2" & vbLf &
+                              "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
+                              "O0001", "G00 X95 Z10" & vbLf & "G00 X86 Z2" & vbLf & "G71 U2 R1" & vbLf & "G71 P30 Q40 U0.5 W0.1 F100" & vbLf &
+                              "N30 G00 X60" & vbLf & "G01 Z-10" & vbLf & "N40 X86" & vbLf & "G00 X95 Z10" & vbLf & "#2=7" & vbLf & "M99")
                    assertEnd(100, 50)
                    Assert.Equal(40.0F, MdlVar.hzV(1))
                    Assert.Equal(7.0F, MdlVar.hzV(2))
+                   Assert.Equal(-3.0F, MdlVar.hzV(7))
+                   Assert.Equal(6.0F, MdlVar.hzV(8))
+                   Assert.Equal(6.0F, MdlVar.hzV(11))
+                   Assert.Equal(-4.0F, MdlVar.hzV(13))
                End Sub)
     End Sub
 
@@ -95,6 +104,17 @@ Public Class MoreProgramTests
                    f.Command4.PerformClick()
                    Assert.Equal(40.0F, CSng(f.txtDnow.Text), 2)
                    Assert.Equal(-10.0F, CSng(f.txtLnow.Text), 2)
+                   ' A move of less than 0.05 in X alone, and a spindle speed from a variable (the
+                   ' variable mark is the one the program window sets for the system).
+                   f.TextBox1.Text = "G01 X40.02"
+                   f.Command4.PerformClick()
+                   Assert.Equal(40.02F, CSng(f.txtDnow.Text), 3)
+                   f.mf1.PerformClick()
+                   f.TextBox1.Text = "#9=600"
+                   f.Command4.PerformClick()
+                   f.TextBox1.Text = "M03 S#9"
+                   f.Command4.PerformClick()
+                   Assert.Equal(600S, lineAll.mS)
                    lineAll.mS = 0
                    f.TextBox1.Text = "G32 X40 Z-30 F2"
                    f.Command4.PerformClick()
@@ -126,11 +146,24 @@ Public Class MoreProgramTests
     End Sub
 
     <Fact>
+    Public Sub SiemensRoughingCycleWithoutItsContourFileIsLeftOutAndTheRunEnds()
+        UI.Run(Sub()
+                   RunProgram(3, "G0 X90 Z5" & vbLf & "_CNAME=""NONE""" & vbLf & "R105=1 R106=0.5 R108=2 R109=0 R110=1 R111=0.2" & vbLf &
+                              "LCYC95" & vbLf & "G0 X90 Z20" & vbLf & "M2")
+                   Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
+                   Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub HncProgramRunsTwoWhileLoopsCyclesAndThread()
         UI.Run(Sub()
                    UI.Messages.Clear()
+                   MdlVar.hzV(3) = 0
+                   ' An IF with no ELSE, looked up past a line that is only a block number.
                    RunProgram(2, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "#1=0" & vbLf & "WHILE #1 LT 2" & vbLf & "#1=#1+1" & vbLf & "ENDW" & vbLf &
                               "#2=0" & vbLf & "WHILE #2 LT 3" & vbLf & "#2=#2+1" & vbLf & "ENDW" & vbLf &
+                              "IF #1 EQ 2" & vbLf & "#3=5" & vbLf & "ENDIF" & vbLf & "N90" & vbLf &
                               "G80 X80 Z-20 F100" & vbLf & "G00 X86 Z2" & vbLf & "G71 U1.5 R0.5 P10 Q20 X0.4 Z0.1 F100" & vbLf &
                               "N10 G00 X40" & vbLf & "G01 Z-30" & vbLf & "N20 X86" & vbLf & "G00 X50 Z5" & vbLf &
                               "G76 C2 X36 Z-20 K1.3 U0.1 V0.1 Q0.9 F2" & vbLf & "G00 X70 Z-5" & vbLf & "M30")
@@ -138,6 +171,7 @@ Public Class MoreProgramTests
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(2.0F, MdlVar.hzV(1))
                    Assert.Equal(3.0F, MdlVar.hzV(2))
+                   Assert.Equal(5.0F, MdlVar.hzV(3))
                End Sub)
     End Sub
 
@@ -145,14 +179,19 @@ Public Class MoreProgramTests
     Public Sub SiemensProgramRunsParameterLinesLoopAndSingleAxisBlocks()
         UI.Run(Sub()
                    UI.Messages.Clear()
+                   ' A label alone and an address word with a formula alone are no subprogram
+                   ' calls; a G158 given twice and then cancelled leaves the Z reading as it was.
                    Dim prg As frmPrg = RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "R2=0" & vbLf & "MA1: R2=R2+1" & vbLf & "IF R2 < 3 GOTOB MA1" & vbLf &
+                              "R3=2*(R1+1)" & vbLf & "MA2:" & vbLf & "X=R1+50" & vbLf &
                               "M3 S500" & vbLf & "_CNAME=""KONT""" & vbLf & "R105=1 R106=0.5 R108=2 R109=0 R110=1 R111=0.2" & vbLf & "LCYC95" & vbLf &
-                              "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf & "M2",
+                              "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf &
+                              "G158 Z10" & vbLf & "G158 Z10" & vbLf & "G158" & vbLf & "M2",
                               "KONT.SPF", "G1 X40 Z0" & vbLf & "Z-30" & vbLf & "X86")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
                    Assert.Equal(40.0F, MdlVar.hzV(1))
                    Assert.Equal(3.0F, MdlVar.hzV(2))
+                   Assert.Equal(82.0F, MdlVar.hzV(3))
                    Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)
                End Sub)
     End Sub
