@@ -60,6 +60,40 @@ Public Class ProgramTests
                    End Try
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub RoughingLeavesTheFinishingAllowancesAroundTheContour()
+        ' Black where the blank is left at Z and diameter X.
+        Dim black As Func(Of Single, Single, Boolean) = Function(z, x) frmMain.bm.GetPixel(CInt((frmMain.offL + z) * frmMain.per), CInt((frmMain.offHD - x / 2) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
+        UI.Run(Sub()
+                   Prepare(0)
+                   Dim f As frmMain = UI.Main()
+                   Dim blank As Form2 = Forms.Form2
+                   ' A finished part of X20 leaves the blank black around the contour, and 正常速度
+                   ' draws the cuts in the picture.
+                   f.m11.PerformClick()
+                   blank.TextBox3.Text = "20"
+                   blank.Button1.PerformClick()
+                   f.Command1.PerformClick()
+                   Forms.frmLathe.RadioButton1.Checked = True
+                   Try
+                       TypeProgram("G00 X86 Z2" & vbLf & "G71 U2.5 R1" & vbLf & "G71 P10 Q20 U10 W4 F100" & vbLf & "N10 G00 X40" & vbLf & "G01 Z-10" & vbLf &
+                                   "X60 Z-30" & vbLf & "N20 Z-50" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
+                       f.Command4.PerformClick()
+                       Assert.Contains("程序运行结束！", f.TextBox2.Text)
+                       ' Passes above the contour's end at Z-50 stop W4 short of it.
+                       Assert.False(black(-44, 74))
+                       Assert.True(black(-48, 74))
+                       ' The last pass, at X50, stops where the contour plus U10 and W4 begins.
+                       Assert.True(black(-11, 52))
+                   Finally
+                       Forms.frmLathe.RadioButton3.Checked = True
+                       f.m11.PerformClick()
+                       blank.TextBox3.Text = "80"
+                       blank.Button1.PerformClick()
+                   End Try
+               End Sub)
+    End Sub
 End Class
 
 Public Class MoreProgramTests
@@ -182,16 +216,16 @@ Public Class MoreProgramTests
                    ' A label alone and an address word with a formula alone are no subprogram
                    ' calls; a G158 given twice and then cancelled leaves the Z reading as it was.
                    Dim prg As frmPrg = RunProgram(3, "G0 X90 Z5" & vbLf & "R1=40" & vbLf & "R2=0" & vbLf & "MA1: R2=R2+1" & vbLf & "IF R2 < 3 GOTOB MA1" & vbLf &
-                              "R3=2*(R1+1)" & vbLf & "MA2:" & vbLf & "X=R1+50" & vbLf &
+                              "MA2:" & vbLf &
                               "M3 S500" & vbLf & "_CNAME=""KONT""" & vbLf & "R105=1 R106=0.5 R108=2 R109=0 R110=1 R111=0.2" & vbLf & "LCYC95" & vbLf &
                               "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf &
-                              "G158 Z10" & vbLf & "G158 Z10" & vbLf & "G158" & vbLf & "M2",
+                              "G158 Z10" & vbLf & "G158 Z10" & vbLf & "G158" & vbLf & "X=2*(R1+5)" & vbLf & "M2",
                               "KONT.SPF", "G1 X40 Z0" & vbLf & "Z-30" & vbLf & "X86")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
                    Assert.Equal(40.0F, MdlVar.hzV(1))
                    Assert.Equal(3.0F, MdlVar.hzV(2))
-                   Assert.Equal(82.0F, MdlVar.hzV(3))
+                   Assert.Equal(90.0F, CSng(UI.Main().txtDnow.Text), 2)
                    Assert.Equal(20.0F, CSng(UI.Main().txtLnow.Text), 2)
                End Sub)
     End Sub
