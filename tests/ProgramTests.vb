@@ -81,7 +81,7 @@ Public Class ProgramTests
                                    "X60 Z-30" & vbLf & "N20 Z-50" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
                        f.Command4.PerformClick()
                        Assert.Contains("程序运行结束！", f.TextBox2.Text)
-                       ' Passes above the contour's end at Z-50 stop W4 short of it.
+                       ' W4 is left beyond the contour's end at Z-50.
                        Assert.False(black(-44, 74))
                        Assert.True(black(-48, 74))
                        ' The last pass, at X50, stops where the contour plus U10 and W4 begins.
