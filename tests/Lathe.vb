@@ -30,6 +30,28 @@ Public Module Lathe
     End Sub
 
     ''' <summary>
+    ''' Runs body with the finished part set to X20, so the blank stays black around a contour, and
+    ''' at 正常速度, which draws the cuts in the picture; both are set back afterwards.
+    ''' </summary>
+    Public Sub OnBlackBlank(ByVal body As Action)
+        Dim f As frmMain = UI.Main()
+        Dim blank As Form2 = Forms.Form2
+        f.m11.PerformClick()
+        blank.TextBox3.Text = "20"
+        blank.Button1.PerformClick()
+        f.Command1.PerformClick()
+        Forms.frmLathe.RadioButton1.Checked = True
+        Try
+            body()
+        Finally
+            Forms.frmLathe.RadioButton3.Checked = True
+            f.m11.PerformClick()
+            blank.TextBox3.Text = "80"
+            blank.Button1.PerformClick()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Chooses a mode (手动, MDI, 单段, 自动) as a click does, also when it is chosen already:
     ''' the choice enables 运行.
     ''' </summary>

@@ -178,31 +178,18 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(3)
                    Dim f As frmMain = UI.Main()
-                   Dim blank As Form2 = Forms.Form2
-                   ' A finished part of X20 leaves the blank black where the contour runs, and
-                   ' 正常速度 draws the cuts in the picture.
-                   f.m11.PerformClick()
-                   blank.TextBox3.Text = "20"
-                   blank.Button1.PerformClick()
-                   f.Command1.PerformClick()
-                   Forms.frmLathe.RadioButton1.Checked = True
-                   Try
-                       f.gnrl.PerformClick()
-                       Dim demos As simperG = Forms.simperG
-                       demos.ListBox1.SelectedItem = "G02/G03倒园演示"
-                       demos.Button1.PerformClick()
-                       SelectMode(f._Option1_3)
-                       f.Command4.PerformClick()
-                       demos.Close()
-                       Assert.Contains("程序运行结束！", f.TextBox2.Text)
-                       ' The R10 corner joins X30 to the shoulder at Z-80, so X40 at Z-75 is cut.
-                       Assert.NotEqual(Color.Black.ToArgb(), frmMain.bm.GetPixel(CInt((frmMain.offL - 75) * frmMain.per), CInt((frmMain.offHD - 20) * frmMain.per)).ToArgb())
-                   Finally
-                       Forms.frmLathe.RadioButton3.Checked = True
-                       f.m11.PerformClick()
-                       blank.TextBox3.Text = "80"
-                       blank.Button1.PerformClick()
-                   End Try
+                   OnBlackBlank(Sub()
+                                    f.gnrl.PerformClick()
+                                    Dim demos As simperG = Forms.simperG
+                                    demos.ListBox1.SelectedItem = "G02/G03倒园演示"
+                                    demos.Button1.PerformClick()
+                                    SelectMode(f._Option1_3)
+                                    f.Command4.PerformClick()
+                                    demos.Close()
+                                    Assert.Contains("程序运行结束！", f.TextBox2.Text)
+                                    ' The R10 corner joins X30 to the shoulder at Z-80, so X40 at Z-75 is cut.
+                                    Assert.NotEqual(Color.Black.ToArgb(), frmMain.bm.GetPixel(CInt((frmMain.offL - 75) * frmMain.per), CInt((frmMain.offHD - 20) * frmMain.per)).ToArgb())
+                                End Sub)
                End Sub)
     End Sub
 

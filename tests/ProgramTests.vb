@@ -68,30 +68,17 @@ Public Class ProgramTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   Dim blank As Form2 = Forms.Form2
-                   ' A finished part of X20 leaves the blank black around the contour, and 正常速度
-                   ' draws the cuts in the picture.
-                   f.m11.PerformClick()
-                   blank.TextBox3.Text = "20"
-                   blank.Button1.PerformClick()
-                   f.Command1.PerformClick()
-                   Forms.frmLathe.RadioButton1.Checked = True
-                   Try
-                       TypeProgram("G00 X86 Z2" & vbLf & "G71 U2.5 R1" & vbLf & "G71 P10 Q20 U10 W4 F100" & vbLf & "N10 G00 X40" & vbLf & "G01 Z-10" & vbLf &
-                                   "X60 Z-30" & vbLf & "N20 Z-50" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
-                       f.Command4.PerformClick()
-                       Assert.Contains("程序运行结束！", f.TextBox2.Text)
-                       ' W4 is left beyond the contour's end at Z-50.
-                       Assert.False(black(-44, 74))
-                       Assert.True(black(-48, 74))
-                       ' The last pass, at X50, stops where the contour plus U10 and W4 begins.
-                       Assert.True(black(-11, 52))
-                   Finally
-                       Forms.frmLathe.RadioButton3.Checked = True
-                       f.m11.PerformClick()
-                       blank.TextBox3.Text = "80"
-                       blank.Button1.PerformClick()
-                   End Try
+                   OnBlackBlank(Sub()
+                                    TypeProgram("G00 X86 Z2" & vbLf & "G71 U2.5 R1" & vbLf & "G71 P10 Q20 U10 W4 F100" & vbLf & "N10 G00 X40" & vbLf & "G01 Z-10" & vbLf &
+                                                "X60 Z-30" & vbLf & "N20 Z-50" & vbLf & "G00 X100 Z40" & vbLf & "M30", f._Option1_3)
+                                    f.Command4.PerformClick()
+                                    Assert.Contains("程序运行结束！", f.TextBox2.Text)
+                                    ' W4 is left beyond the contour's end at Z-50.
+                                    Assert.False(black(-44, 74))
+                                    Assert.True(black(-48, 74))
+                                    ' The last pass, at X50, stops where the contour plus U10 and W4 begins.
+                                    Assert.True(black(-11, 52))
+                                End Sub)
                End Sub)
     End Sub
 End Class
