@@ -206,7 +206,7 @@ Public Class MoreProgramTests
                               "MA2:" & vbLf &
                               "M3 S500" & vbLf & "_CNAME=""KONT""" & vbLf & "R105=1 R106=0.5 R108=2 R109=0 R110=1 R111=0.2" & vbLf & "LCYC95" & vbLf &
                               "G1 X=R1 Z0 F100" & vbLf & "Z-30" & vbLf & "G3 X60 Z-40 CR=10" & vbLf & "G0 X90 Z20" & vbLf &
-                              "G158 Z10" & vbLf & "G158 Z10" & vbLf & "G158" & vbLf & "X=2*(R1+5)" & vbLf & "M2",
+                              "G158 Z10" & vbLf & "G158 Z10" & vbLf & "G158" & vbLf & "N90 X=2*(R1+5)" & vbLf & "M2",
                               "KONT.SPF", "G1 X40 Z0" & vbLf & "Z-30" & vbLf & "X86")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
