@@ -30,6 +30,21 @@ Public Module Lathe
     End Sub
 
     ''' <summary>
+    ''' 简单G指令程序演示: loads the demo program into a new program window and runs it in the 自动
+    ''' mode, then closes the demo window.
+    ''' </summary>
+    Public Sub RunDemo(ByVal demo As String)
+        Dim f As frmMain = UI.Main()
+        f.gnrl.PerformClick()
+        Dim demos As simperG = Forms.simperG
+        demos.ListBox1.SelectedItem = demo
+        demos.Button1.PerformClick()
+        SelectMode(f._Option1_3)
+        f.Command4.PerformClick()
+        demos.Close()
+    End Sub
+
+    ''' <summary>
     ''' Runs body with the finished part set to X20, so the blank stays black around a contour, and
     ''' at 正常速度, which draws the cuts in the picture; both are set back afterwards.
     ''' </summary>

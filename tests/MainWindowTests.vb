@@ -179,13 +179,7 @@ Public Class MainWindowTests
                    Prepare(3)
                    Dim f As frmMain = UI.Main()
                    OnBlackBlank(Sub()
-                                    f.gnrl.PerformClick()
-                                    Dim demos As simperG = Forms.simperG
-                                    demos.ListBox1.SelectedItem = "G02/G03倒园演示"
-                                    demos.Button1.PerformClick()
-                                    SelectMode(f._Option1_3)
-                                    f.Command4.PerformClick()
-                                    demos.Close()
+                                    RunDemo("G02/G03倒园演示")
                                     Assert.Contains("程序运行结束！", f.TextBox2.Text)
                                     ' The R10 corner joins X30 to the shoulder at Z-80, so X40 at Z-75 is cut.
                                     Assert.NotEqual(Color.Black.ToArgb(), frmMain.bm.GetPixel(CInt((frmMain.offL - 75) * frmMain.per), CInt((frmMain.offHD - 20) * frmMain.per)).ToArgb())
@@ -205,16 +199,10 @@ Public Class MainWindowTests
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
-                   f.gnrl.PerformClick()
-                   Dim demos As simperG = Forms.simperG
-                   demos.ListBox1.SelectedItem = demo
-                   demos.Button1.PerformClick()
-                   SelectMode(f._Option1_3)
-                   f.Command4.PerformClick()
+                   RunDemo(demo)
                    Assert.Contains("程序运行结束！", f.TextBox2.Text)
                    Assert.Equal(90.0F, CSng(f.txtDnow.Text), 2)
                    Assert.Equal(50.0F, CSng(f.txtLnow.Text), 2)
-                   demos.Close()
                End Sub)
     End Sub
 End Class
