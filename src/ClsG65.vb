@@ -116,11 +116,11 @@ Public Class ClsG65
                 hzV(Pnumber) = Math.Sqrt(Qvalue)
             Case "H31"
                 ' R is taken in degrees. Example: Q = 10, R = 30 gives 10 * sin(30°) = 5.
-                hzV(Pnumber) = Qvalue * Math.Sin(Rvalue * 3.1415927F / 180)
+                hzV(Pnumber) = Qvalue * Math.Sin(Rvalue * pi / 180)
             Case "H32"
-                hzV(Pnumber) = Qvalue * Math.Cos(Rvalue * 3.1415927F / 180)
+                hzV(Pnumber) = Qvalue * Math.Cos(Rvalue * pi / 180)
             Case "H33"
-                hzV(Pnumber) = Qvalue * Math.Tan(Rvalue * 3.1415927F / 180)
+                hzV(Pnumber) = Qvalue * Math.Tan(Rvalue * pi / 180)
             Case "H80"
                 ' Skip tells the caller to continue at gotoIndex, the index of the line labelled
                 ' "N" plus the P digits.

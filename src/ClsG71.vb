@@ -236,19 +236,19 @@ Public Class ClsG71
                 r = Math.Sqrt(System.Math.Abs(Rn * Rn - (y / 2 - c(1)) ^ 2))
                 ' The angles in c(2)/c(3), compared with 90° and 270°, choose which side of the
                 ' centre holds the arc.
-                If G71Data_1(i).Gcd = "03" And c(3) <= 1.5707964F Then
+                If G71Data_1(i).Gcd = "03" And c(3) <= pi / 2 Then
                     Zn = c(0) + r
                     Return Zn
                 End If
-                If G71Data_1(i).Gcd = "03" And c(2) >= 1.5707964F Then
+                If G71Data_1(i).Gcd = "03" And c(2) >= pi / 2 Then
                     Zn = c(0) - r
                     Return Zn
                 End If
-                If G71Data_1(i).Gcd = "02" And c(3) >= 1.5707964F * 3 Then
+                If G71Data_1(i).Gcd = "02" And c(3) >= 3 * pi / 2 Then
                     Zn = c(0) + r
                     Return Zn
                 End If
-                If G71Data_1(i).Gcd = "02" And c(3) < 1.5707964F * 3 Then
+                If G71Data_1(i).Gcd = "02" And c(3) < 3 * pi / 2 Then
                     Zn = c(0) - r
                     Return Zn
                 End If

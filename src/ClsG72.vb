@@ -124,13 +124,13 @@ Public Class ClsG72
 
                         ' The test against pi/2 picks the lower or upper half of the circle, and
                         ' the result is doubled into a diameter.
-                        If G71Data_1(index).Gcd = "03" And moveType.startA >= 1.5707964F Then
+                        If G71Data_1(index).Gcd = "03" And moveType.startA >= pi / 2 Then
                             calD = (calCircleValue(1) - tmp) * 2
                             Exit Function
-                        ElseIf G71Data_1(index).Gcd = "02" And moveType.startA <= 1.5707964F Then
+                        ElseIf G71Data_1(index).Gcd = "02" And moveType.startA <= pi / 2 Then
                             calD = (calCircleValue(1) + tmp) * 2
                             Exit Function
-                        ElseIf G71Data_1(index).Gcd = "02" And moveType.endA >= 1.5707964F Then
+                        ElseIf G71Data_1(index).Gcd = "02" And moveType.endA >= pi / 2 Then
                             calD = (calCircleValue(1) + tmp) * 2
                             Exit Function
                         End If

@@ -263,16 +263,16 @@ Class myCal_2010
                 ' Degrees are converted with a Single approximation of pi, so exact angles come
                 ' out slightly off. This is why TAN of 45 and COS of 90 are forced to their exact
                 ' values.
-                Fnct = Math.Tan(vl * 3.1415927F / 180)
+                Fnct = Math.Tan(vl * pi / 180)
                 If vl = 45 Then Fnct = 1
             Case "SIN"
-                Fnct = Math.Sin(vl * 3.1415927F / 180)
+                Fnct = Math.Sin(vl * pi / 180)
             Case "COS"
-                Fnct = Math.Cos(vl * 3.1415927F / 180)
+                Fnct = Math.Cos(vl * pi / 180)
                 If vl = 90 Then Fnct = 0
             Case "ATAN"
                 ' The result is in degrees, matching the degree input of the other functions.
-                Fnct = Math.Atan(vl) * 180 / 3.1415927F
+                Fnct = Math.Atan(vl) * 180 / pi
             Case "SQRT"
                 If vl < 0 Then
                     MsgBox("错误：负数开平方！")
