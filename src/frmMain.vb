@@ -155,7 +155,7 @@ Public Class frmMain
                 Select Case kc
                     ' Left and right change Z (Lnow), up and down change diameter (Dnow). Shift
                     ' gives 2 mm per step, otherwise 0.5 mm.
-                    Case 37 '< "左" > key pressed:
+                    Case Keys.Left '< "左" > key pressed:
 
                         If e.Shift Then
                             moveType.Lnext = moveType.Lnow - 2
@@ -164,7 +164,7 @@ Public Class frmMain
                             moveType.Lnext = moveType.Lnow - 0.5
                             moveType.main()
                         End If
-                    Case 39 '< "右" > key pressed:
+                    Case Keys.Right '< "右" > key pressed:
 
                         If e.Shift Then
                             moveType.Lnext = moveType.Lnow + 2
@@ -173,7 +173,7 @@ Public Class frmMain
                             moveType.Lnext = moveType.Lnow + 0.5
                             moveType.main()
                         End If
-                    Case 38 '< "前" > key pressed:
+                    Case Keys.Up '< "前" > key pressed:
 
                         If e.Shift Then
                             moveType.Dnext = moveType.Dnow - 2
@@ -182,7 +182,7 @@ Public Class frmMain
                             moveType.Dnext = moveType.Dnow - 0.5
                             moveType.main()
                         End If
-                    Case 40 '< "后" > key pressed:
+                    Case Keys.Down '< "后" > key pressed:
 
                         If e.Shift Then
                             moveType.Dnext = moveType.Dnow + 2
