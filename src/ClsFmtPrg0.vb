@@ -29,10 +29,7 @@ Public Class ClsFmtPrg0
     ''' This dialect passes the program text through unchanged.
     ''' </summary>
     Friend Overrides Function dospace2(ByVal prgTxt As String) As String
-        Dim tempstr As String
-        tempstr = prgTxt
-
-        Return tempstr
+        Return prgTxt
 
 
     End Function

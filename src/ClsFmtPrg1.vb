@@ -24,10 +24,7 @@ Public Class ClsFmtPrg1
     End Sub
 
     Friend Overrides Function dospace2(ByVal prgTxt As String) As String
-        Dim tempstr As String
-        tempstr = prgTxt
-
-        Return tempstr
+        Return prgTxt
 
 
     End Function

@@ -174,7 +174,6 @@ Public Class ClsFmtPrg8
         Dim listM() As String
         Dim listComp() As String
         Dim i3, i4, purePos, pPos, j3, j4, k3, combPos, len8, vlen, mePos As Short
-        Dim r4 As String
 
         listC = Split(keywordStr, " ")
 
@@ -246,8 +245,7 @@ Public Class ClsFmtPrg8
             End If
         Next j3
 
-        r4 = arr2Str(strList)
-        dospace3 = r4
+        dospace3 = arr2Str(strList)
 
     End Function
 

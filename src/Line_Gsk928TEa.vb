@@ -174,7 +174,7 @@ Public Class Line_Gsk928TEa
     End Function
 
     Friend Overridable Function vMark2addr(ByVal strWord As String) As String
-        Dim mstr As String = strWord.Substring(1), result As String
+        Dim mstr As String = strWord.Substring(1)
         If strWord(0) = "X" Or strWord(0) = "Z" Or strWord(0) = "R" Or strWord(0) = "U" Or strWord(0) = "W" Or strWord(0) = "P" Or strWord(0) = "E" Then
             ' The variable number follows the mark character, and its value is scaled by 1/1000,
             ' so 5000 becomes 5.
@@ -182,8 +182,7 @@ Public Class Line_Gsk928TEa
         Else
             MsgBox("本软件不支持用变量给" & strWord(0) & "代码赋值！") : mstr = "" '直接赋空值..与理理论不符！ 不能运行！
         End If
-        result = mstr
-        Return result
+        Return mstr
     End Function
 
     Private Sub doG51()

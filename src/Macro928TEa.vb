@@ -128,7 +128,6 @@ Public Class Macro928TEa
     ''' </summary>
     Public Shared Function IfExpr(ByVal strExpr As String) As Boolean
         Dim cmd() As String, comp, comp2 As String
-        Dim Result As Boolean
         Dim compA, compB As Double
         strExpr = Trim(strExpr)
         cmd = Split(strExpr, " ")
@@ -137,8 +136,7 @@ Public Class Macro928TEa
         compMark = cmd(1)
         compA = calFml(comp)
         compB = calFml(comp2)
-        Result = doComp(compA, compB, compMark)
-        Return Result
+        Return doComp(compA, compB, compMark)
     End Function
 
     ''' <summary>

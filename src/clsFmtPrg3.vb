@@ -97,9 +97,7 @@ nextstr:
     '按行为单位进行处理，把每行组分割为若干个小段，每一个逗号作为一个单位
     '比如A=a+b，处理成A_=_a_+_b
     Friend Overrides Function dospace2(ByVal prgTxt As String) As String
-        Dim backStr As String
-        backStr = Me.dospace3(prgTxt)
-        Return backStr
+        Return Me.dospace3(prgTxt)
     End Function
 
     '此函数从dospace中独立出来
