@@ -38,11 +38,11 @@ Public Class ClsFmtPrg2
 
         ' Collapses each run of spaces to one space; other whitespace is kept.
         For i = s To fstr.Length - 1
-            If CStr(fstr(CInt(i))) <> " " Then
-                pString = pString & CStr(fstr(CInt(i)))
+            If fstr(i) <> " " Then
+                pString = pString & fstr(i)
                 charLEDIT = False
             Else
-                If Not charLEDIT Then pString = pString & CStr(fstr(CInt(i)))
+                If Not charLEDIT Then pString = pString & fstr(i)
                 charLEDIT = True
             End If
         Next i
@@ -240,13 +240,13 @@ naL:
                     If strChar = ";" Then '行号开头，行结尾
                         Exit For
                     ElseIf strChar = "G" Then 'G
-                        Call checkG(keywordStr2(j).Substring(1), CShort(i), CShort(j))
+                        Call checkG(keywordStr2(j).Substring(1), i, j)
                     Else
                         '坐标直线
                         dtc = Split(LinearStr, " ")
                         For m = 0 To UBound(dtc)
                             If strChar = dtc(m) Then
-                                Call checkL(keywordStr2(j).Substring(1), CShort(i), CShort(j), strChar)
+                                Call checkL(keywordStr2(j).Substring(1), i, j, strChar)
                                 GoTo nextOne
                             End If
                         Next m
@@ -254,7 +254,7 @@ naL:
                         dtc = Split(otherStr, " ")
                         For m = 0 To UBound(dtc)
                             If strChar = dtc(m) Then
-                                Call checkOther(keywordStr2(j).Substring(1), CShort(i), CShort(j), strChar)
+                                Call checkOther(keywordStr2(j).Substring(1), i, j, strChar)
                                 GoTo nextOne
                             End If
                         Next m

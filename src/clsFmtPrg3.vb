@@ -29,11 +29,11 @@ Public Class ClsFmtPrg3
         For i = 0 To fstr.Length - 1
             ' Only the space character is collapsed; a run of spaces becomes one, e.g. "G1   X5"
             ' becomes "G1 X5".
-            If CType(fstr.Chars(i), String) <> " " Then
-                tmpBS = tmpBS & CType(fstr.Chars(i), String)
+            If fstr.Chars(i) <> " " Then
+                tmpBS = tmpBS & fstr.Chars(i)
                 bssingleqt = False
             Else
-                If Not bssingleqt Then tmpBS = tmpBS & CType(fstr.Chars(i), String)
+                If Not bssingleqt Then tmpBS = tmpBS & fstr.Chars(i)
                 bssingleqt = True
             End If
         Next
