@@ -27,7 +27,7 @@ Public Class MacroFncNew
         Dim ttmp() As String
         Dim n As Int16
         Dim strV As String
-        Dim Vvv As Int16
+        Dim vNum As Int16
 
         ttmp = Split(strLine)
         ' Drops a leading sequence number such as N10 so the statement starts with the variable
@@ -40,9 +40,9 @@ Public Class MacroFncNew
             If n > 0 Then
                 ' For the mark followed by "100=5+1", n is 5, so the number is the 3 characters
                 ' after the mark (100) and the formula is "5+1".
-                Vvv = CInt(Strings.Left(strLine.Substring(1), n - 2))
+                vNum = CInt(Strings.Left(strLine.Substring(1), n - 2))
                 strV = Strings.Right(strLine, strLine.Length - n)
-                hzV(Vvv) = calFml(strV)
+                hzV(vNum) = calFml(strV)
             End If
         End If
     End Sub

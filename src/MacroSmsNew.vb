@@ -14,10 +14,10 @@ Public Class MacroSmsNew
     ''' Sets numbered variables from every token that starts with vMark and holds an "=".
     ''' </summary>
     Public Shared Sub getVvalue(ByVal strLine As String)
-        Dim bvb() As String
-        bvb = Split(strLine, " ")
+        Dim words() As String
+        words = Split(strLine, " ")
         ' Replace removes every occurrence of the N token text, not only the first.
-        If Left(bvb(0), 1) = "N" Then strLine = Trim(Replace(strLine, bvb(0), ""))
+        If Left(words(0), 1) = "N" Then strLine = Trim(Replace(strLine, words(0), ""))
         Dim sstmp() As String
         sstmp = Split(strLine, " ")
 

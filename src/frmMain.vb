@@ -509,14 +509,14 @@ part1:
 
     Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseClick
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            Dim tty, ttx As Single
-            tty = e.Location.Y
-            ttx = e.Location.X
+            Dim cursorX, cursorZ As Single
+            cursorX = e.Location.Y
+            cursorZ = e.Location.X
             ' Inverse of the drawing mapping. Dividing by per turns pixels into mm, and the radial
             ' offset is doubled to show a diameter.
-            tty = (tty / per - offHD) * 2
-            ttx = ttx / per - offL
-            MsgBox("当前光标位置 Ｘ坐标：" & tty & " ； Ｚ坐标：" & ttx)
+            cursorX = (cursorX / per - offHD) * 2
+            cursorZ = cursorZ / per - offL
+            MsgBox("当前光标位置 Ｘ坐标：" & cursorX & " ； Ｚ坐标：" & cursorZ)
         End If
     End Sub
 

@@ -407,7 +407,7 @@ Public Class line_Gsk928New
 
     Public Sub M9897()
         Dim s As String
-        Dim Stank As Boolean
+        Dim isM97 As Boolean
         ' A new call starts its pass count again.
         If strM = "98" Then doneTm = 0
         If strP <> "" Then
@@ -436,7 +436,7 @@ Public Class line_Gsk928New
         End If
 
         If strM = "M97" Then
-            Stank = True
+            isM97 = True
 
         End If
 

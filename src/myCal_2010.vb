@@ -166,7 +166,7 @@ Class myCal_2010
 #Region "算式行的第1法则计算(功能代号是N1)：带函数的"
     Private Sub calN1_in(ByRef strFmlM() As String)
         Dim i As Short, j1 As Short, lf1 As Short
-        Dim mlDivMake As Boolean
+        Dim mulDivMark As Boolean
         '计算三角函数
         For i = 0 To UBound(strFmlM)
             If strFmlM(i) = "SIN" Or strFmlM(i) = "COS" Or strFmlM(i) = "TAN" Or strFmlM(i) = "ATAN" Or strFmlM(i) = "SQRT" Then
@@ -178,17 +178,17 @@ Class myCal_2010
         Next
         '计算四则运算
         For i = 0 To UBound(strFmlM)
-            If Not mlDivMake Then
+            If Not mulDivMark Then
                 If IsNumeric(strFmlM(i)) Then lf1 = i
                 ' lf1 stays on the number left of the first "*" or "/", so the whole run from that
                 ' operand to the next "+" or "-", or to the end, goes to MDcal. For example, 1 + 2
                 ' * 3 - 4 reduces tokens 2 to 4 to "6", leaving 1 + 6 - 4.
-                If strFmlM(i) = "*" Or strFmlM(i) = "/" Then mlDivMake = True 'div=除号
+                If strFmlM(i) = "*" Or strFmlM(i) = "/" Then mulDivMark = True 'div=除号
             End If
-            If mlDivMake Then
+            If mulDivMark Then
                 If strFmlM(i) = "+" Or strFmlM(i) = "-" Then
                     j1 = i - 1 '加减号前面是被乘数或除数
-                    mlDivMake = False
+                    mulDivMark = False
                     Dim gue As Short = j1 - lf1
                     Dim strSj(gue) As String, j0 As Short
                     For j0 = 0 To UBound(strSj)
@@ -198,11 +198,11 @@ Class myCal_2010
                     For j0 = lf1 To j1
                         strFmlM(j0) = strSj(j0 - lf1)
                     Next
-                    mlDivMake = False
+                    mulDivMark = False
                 End If
                 If i = UBound(strFmlM) Then
                     j1 = i
-                    mlDivMake = False
+                    mulDivMark = False
                     Dim gue As Short = j1 - lf1
                     Dim strSj(gue) As String, j0 As Short
                     For j0 = 0 To UBound(strSj)
@@ -212,7 +212,7 @@ Class myCal_2010
                     For j0 = lf1 To j1
                         strFmlM(j0) = strSj(j0 - lf1)
                     Next
-                    mlDivMake = False
+                    mulDivMark = False
                 End If
             End If
         Next
