@@ -61,7 +61,6 @@ Public Class ClsTool
         Next
     End Sub
     Sub showTool(ByVal t As String, ByVal Dnow As Single, ByVal Lnow As Single)
-        Const True1 = True
         Dim i As Short
         '*****do data****
         For i = 0 To 12
@@ -101,7 +100,7 @@ Public Class ClsTool
                     otspen.Alignment = Drawing2D.PenAlignment.Outset
                     frmMain.gr1.DrawPolygon(otspen, movePtsMR)
                 End If
-            Case True1
+            Case True
                 If Not highSpeed Then
                     frmMain.gr.FillPolygon(Brushes.Red, movePtsMR)
                 Else
@@ -123,7 +122,6 @@ Public Class ClsTool
     ''' positions rather than reusing them.
     ''' </summary>
     Sub clearTool(ByVal t As String, ByVal Dnow As Single, ByVal Lnow As Single)
-        Const True1 = True
 
         Dim i As Short
 
@@ -152,7 +150,7 @@ Public Class ClsTool
                 Else
                     frmMain.gr1.DrawPolygon(otspen, movePts)
                 End If
-            Case True1
+            Case True
                 For i = 0 To UBound(movePts)
                     movePts(i).X = pts(i).X + dx
                     movePts(i).Y = pts(i).Y + dy
@@ -197,7 +195,6 @@ Public Class ClsTool
     ''' stroking its edge.
     ''' </summary>
     Sub hideTool(ByVal t As String, ByVal Dnow As Single, ByVal Lnow As Single)
-        Const True1 = True
         dy = (Dnow / 2 + frmMain.offHD) * frmMain.per
         dx = (Lnow + frmMain.offL) * frmMain.per
         Dim i As Short
@@ -215,7 +212,7 @@ Public Class ClsTool
                 Else
                     frmMain.gr1.FillPolygon(drawBrush, movePts)
                 End If
-            Case True1
+            Case True
                 If Not highSpeed Then
                     frmMain.gr.FillPolygon(drawBrush, movePtsMR)
                 Else
