@@ -38,9 +38,10 @@ Public Class ClsG76
 
       Dim splitChars As String = " "
       Dim S() As String
-      S = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber), splitChars)
+      Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+      S = Split(prg.prgLns(prg.runNumber), splitChars)
       Dim S_next() As String
-      S_next = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1), splitChars)
+      S_next = Split(prg.prgLns(prg.runNumber + 1), splitChars)
 
       '----------------------------------------------
       D0 = moveType.Dnow

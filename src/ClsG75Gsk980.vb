@@ -98,8 +98,8 @@ L1:
 
    ' Get G75 data from next line
    Overridable Sub G75Data()
-      ' Parameters come from the block after the current one, or from the sub program's lines at
-      ' that index during M98. The first character of each word is the address. An empty word from
+      ' Parameters come from the block after the current one in the running program, the sub
+      ' program during M98. The first character of each word is the address. An empty word from
       ' doubled spaces throws.
       Dim i As Short
 
@@ -107,10 +107,8 @@ L1:
       Dim S() As String
 
       '----------------------------------------------
-      S = Split(frmMain.frmPrg1.prgLns(frmMain.frmPrg1.runNumber + 1), splitChars)
-      If Line_Gsk980.M98 Then
-         S = Split(frmMain.frmPrg_sub.prgLns(frmMain.frmPrg1.runNumber + 1), splitChars)
-      End If
+      Dim prg As frmPrg = If(Line_GSK980New.M98, frmMain.frmPrg_sub, frmMain.frmPrg1)
+      S = Split(prg.prgLns(prg.runNumber + 1), splitChars)
 
 
       D0 = moveType.Dnow

@@ -304,14 +304,13 @@ Public Class line_FanucNew
                 Dim clsG75 As New ClsG75
                 clsG75.main()
                 G7X = 0
-                ' Inside a subprogram, the main program's run number is set one past the
-                ' subprogram's run number.
+                ' The cycle's second block has been read, so the running program goes on after it.
                 If Not M98 Then
                     frmMain.frmPrg1.runNumber += 1S
                 End If
 
                 If M98 Then
-                    frmMain.frmPrg1.runNumber = frmMain.frmPrg_sub.runNumber + 1S
+                    frmMain.frmPrg_sub.runNumber += 1S
                 End If
             Case 76
                 Dim clsG76 As New ClsG76
@@ -323,7 +322,7 @@ Public Class line_FanucNew
                 End If
 
                 If M98 Then
-                    frmMain.frmPrg1.runNumber = frmMain.frmPrg_sub.runNumber + 1S
+                    frmMain.frmPrg_sub.runNumber += 1S
                 End If
         End Select
 

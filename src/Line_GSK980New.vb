@@ -129,7 +129,7 @@ Public Class Line_GSK980New
                 End If
                 G7X = 0
                 ' The cycle's second block has been read, so the run goes on after it.
-                If M98 Then frmMain.frmPrg1.runNumber = frmMain.frmPrg_sub.runNumber + 1S Else frmMain.frmPrg1.runNumber += 1S
+                If M98 Then frmMain.frmPrg_sub.runNumber += 1S Else frmMain.frmPrg1.runNumber += 1S
         End Select
 
         If isG70 Then

@@ -167,6 +167,8 @@ Public Class frmUG
             If CheckBox2.Checked = False Then
                 If splitstring(0) = "SPINDL" Then
                     Dim splitSpindle() As String = Split(splitstring(1), ",")
+                    ' A SPINDL record with no speed field, such as SPINDL/OFF, is skipped.
+                    If UBound(splitSpindle) < 1 Then Continue For
                     Dim GCode, CodeS As String
                     If splitSpindle(0) = "RPM" Then
                         GCode = "G97"

@@ -408,8 +408,8 @@ Public Class line_Gsk928New
     Public Sub M9897()
         Dim s As String
         Dim isM97 As Boolean
-        ' A new call starts its pass count again.
-        If strM = "98" Then doneTm = 0
+        ' A new call starts its pass count and its repeat count again, so with no L the first M99 returns.
+        If strM = "98" Then doneTm = 0 : tm = 0
         If strP <> "" Then
             s = "N" & strP
             oldRunnumber = frmMain.frmPrg1.runNumber

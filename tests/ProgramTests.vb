@@ -15,13 +15,14 @@ Public Class ProgramTests
                    myCal_2010.vMark = Nothing
                    ' G65 operands of one or two digits, negated or not, and formulas with a
                    ' negated negative variable and a sign after "[".
-                   RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
+                   Dim prg As frmPrg = RunProgram(nc, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=40" & vbLf & "G01 X#1 Z0 F100" & vbLf &
                               "G01 Z-20" & vbLf & "G02 X50 Z-25 R5" & vbLf & "G03 X60 Z-30 R5" & vbLf &
                               "G00 X90 Z2" & vbLf & "G90 X70 Z-40 F100" & vbLf & "#6=3" & vbLf & "G65 H01 P#7 Q-#6" & vbLf &
                               "G65 H03 P#8 Q#6 R-#6" & vbLf & "#10=-2" & vbLf & "#11=3*-#10" & vbLf & "#13=[-3+1]*2" & vbLf &
                               "M98 P0001" & vbLf & "G00 X100 Z50" & vbLf & "M30",
                               "O0001", "G00 X95 Z10" & vbLf & "G00 X86 Z2" & vbLf & "G71 U2 R1" & vbLf & "G71 P30 Q40 U0.5 W0.1 F100" & vbLf &
-                              "N30 G00 X60" & vbLf & "G01 Z-10" & vbLf & "N40 X86" & vbLf & "G00 X95 Z10" & vbLf & "#2=7" & vbLf & "M99")
+                              "N30 G00 X60" & vbLf & "G01 Z-10" & vbLf & "N40 X86" & vbLf & "G00 X95 Z10" & vbLf & "#2=7" & vbLf & "M99",
+                              "O0002", "G00 X90 Z-45" & vbLf & "G75 R0.5" & vbLf & "G75 X70 Z-50 P1500 Q2000 F80" & vbLf & "G00 X95" & vbLf & "M99")
                    assertEnd(100, 50)
                    Assert.Equal(40.0F, MdlVar.hzV(1))
                    Assert.Equal(7.0F, MdlVar.hzV(2))
@@ -29,6 +30,17 @@ Public Class ProgramTests
                    Assert.Equal(6.0F, MdlVar.hzV(8))
                    Assert.Equal(6.0F, MdlVar.hzV(11))
                    Assert.Equal(-4.0F, MdlVar.hzV(13))
+                   ' A grooving cycle in a subprogram cuts its groove, from Z-45 to Z-50 down to X70, and
+                   ' the subprogram goes on after the cycle's second block.
+                   Dim black As Func(Of Single, Single, Boolean) = Function(z, x) frmMain.bm.GetPixel(CInt((frmMain.offL + z) * frmMain.per), CInt((frmMain.offHD - x / 2) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
+                   OnBlackBlank(Sub()
+                                    TypeProgram("G00 X90 Z5" & vbLf & "M98 P0002" & vbLf & "G00 X100 Z50" & vbLf & "M30", UI.Main()._Option1_3,
+                                                IO.Path.Combine(IO.Path.GetDirectoryName(prg.prgFileName), "groove.cnc"))
+                                    UI.Main().Command4.PerformClick()
+                                    assertEnd(100, 50)
+                                    Assert.False(black(-47, 74))
+                                    Assert.True(black(-52, 74))
+                                End Sub)
                End Sub)
     End Sub
 
@@ -85,10 +97,12 @@ End Class
 
 Public Class MoreProgramTests
     <Fact>
-    Public Sub FanucProgramRunsWhileLoop()
+    Public Sub FanucProgramRunsWhileLoopAndCyclesInASubprogram()
         UI.Run(Sub()
-                   RunProgram(4, "G00 X90 Z5" & vbLf & "#1=0" & vbLf & "WHILE [#1 LT 3] DO1" & vbLf & "#1=#1+1" & vbLf & "END1" & vbLf &
-                              "G00 X70 Z-10" & vbLf & "M30")
+                   RunProgram(4, "G00 X90 Z5" & vbLf & "M03 S500" & vbLf & "#1=0" & vbLf & "WHILE [#1 LT 3] DO1" & vbLf & "#1=#1+1" & vbLf & "END1" & vbLf &
+                              "M98 P0034" & vbLf & "G00 X70 Z-10" & vbLf & "M30",
+                              "O0034", "O0034" & vbLf & "G00 X90 Z-45" & vbLf & "G75 R0.5" & vbLf & "G75 X70 Z-50 P1500 Q2000 F80" & vbLf &
+                              "G00 X90 Z-55" & vbLf & "G76 P010060 Q100 R0.05" & vbLf & "G76 X82 Z-70 P1200 Q400 F2" & vbLf & "G00 X95" & vbLf & "M99")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(3.0F, MdlVar.hzV(1))
                    Assert.Equal(-10.0F, CSng(UI.Main().txtLnow.Text), 2)
@@ -156,11 +170,11 @@ Public Class MoreProgramTests
                    UI.Messages.Clear()
                    Dim prg As frmPrg = RunProgram(1, "G00 X90 Z5" & vbLf & "M03 S600" & vbLf & "G00 X50 Z2" & vbLf & "G33 Z-20 P2" & vbLf &
                               "G00 X60 Z2" & vbLf & "G90 X55 Z-10 F100" & vbLf & "G01 X70 Z-10" & vbLf & "G03 X80 Z-15 R5" & vbLf &
-                              "G00 X80 Z0" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf & "G00 X90" & vbLf & "M02" & vbLf &
+                              "G00 X80 Z0" & vbLf & "M98 P100 L2" & vbLf & "M98 P100 L2" & vbLf & "M98 P100" & vbLf & "G00 X90" & vbLf & "M02" & vbLf &
                               "N100 G01 W-1 F100" & vbLf & "M99")
                    Assert.Contains("程序运行结束！", UI.Main().TextBox2.Text)
                    Assert.Equal(90.0F, CSng(UI.Main().txtDnow.Text), 2)
-                   Assert.Equal(-4.0F, CSng(UI.Main().txtLnow.Text), 2)
+                   Assert.Equal(-5.0F, CSng(UI.Main().txtLnow.Text), 2)
                    Assert.Equal(New String() {"程序已保存在" & prg.prgFileName}, UI.Messages.ToArray())
                    Assert.Equal(2.0F, moveType.Fm)
                End Sub)

@@ -151,7 +151,7 @@ Public Class WindowTests
         Dim cls As String = "TOOLNO/2" & vbLf & "TURRET/FRONT,2" & vbLf & "SPINDL/RPM,500" & vbLf & "FEDRAT/MMPM,100" & vbLf &
             "RAPID" & vbLf & "GOTO/45.0,0.0,5.0" & vbLf & "GOTO/20.0,0.0,0.0" & vbLf &
             "CIRCLE/20.0,0.0,-10.0,0.0,1.0000,0.0,10.0" & vbLf & "GOTO/30.0,0.0,-10.0" & vbLf &
-            "THREAD/TURN,LEAD,1.5" & vbLf & "GOTO/30.0,0.0,-30.0" & vbLf & "END-OF-PATH"
+            "THREAD/TURN,LEAD,1.5" & vbLf & "GOTO/30.0,0.0,-30.0" & vbLf & "SPINDL/OFF" & vbLf & "END-OF-PATH"
         UI.Run(Sub()
                    Prepare(nc)
                    UI.Main().UGNX刀轨文件ToolStripMenuItem.PerformClick()
