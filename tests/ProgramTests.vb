@@ -6,6 +6,13 @@ Public Class ProgramTests
         Assert.Equal(l, CSng(f.txtLnow.Text), 2)
     End Sub
 
+    ''' <summary>
+    ''' Black where the blank is left at Z and diameter X.
+    ''' </summary>
+    Private Shared Function black(ByVal z As Single, ByVal x As Single) As Boolean
+        Return frmMain.bm.GetPixel(CInt((frmMain.offL + z) * frmMain.per), CInt((frmMain.offHD - x / 2) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
+    End Function
+
     <Theory>
     <InlineData(0)>
     <InlineData(6)>
@@ -32,7 +39,6 @@ Public Class ProgramTests
                    Assert.Equal(-4.0F, MdlVar.hzV(13))
                    ' A grooving cycle in a subprogram cuts its groove, from Z-45 to Z-50 down to X70, and
                    ' the subprogram goes on after the cycle's second block.
-                   Dim black As Func(Of Single, Single, Boolean) = Function(z, x) frmMain.bm.GetPixel(CInt((frmMain.offL + z) * frmMain.per), CInt((frmMain.offHD - x / 2) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
                    OnBlackBlank(Sub()
                                     TypeProgram("G00 X90 Z5" & vbLf & "M98 P0002" & vbLf & "G00 X100 Z50" & vbLf & "M30", UI.Main()._Option1_3,
                                                 IO.Path.Combine(IO.Path.GetDirectoryName(prg.prgFileName), "groove.cnc"))
@@ -75,8 +81,6 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub RoughingLeavesTheFinishingAllowancesAroundTheContour()
-        ' Black where the blank is left at Z and diameter X.
-        Dim black As Func(Of Single, Single, Boolean) = Function(z, x) frmMain.bm.GetPixel(CInt((frmMain.offL + z) * frmMain.per), CInt((frmMain.offHD - x / 2) * frmMain.per)).ToArgb() = Color.Black.ToArgb()
         UI.Run(Sub()
                    Prepare(0)
                    Dim f As frmMain = UI.Main()
